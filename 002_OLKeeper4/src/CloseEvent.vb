@@ -1,4 +1,4 @@
-Imports PrideTor.Log
+Imports OLKeeper4.PrideTor.Log
 
 Class CloseEvent
     Implements IDisposable

@@ -14,7 +14,7 @@ Partial Friend Class PrideTorAboutForm
         Try
 
             ' Steuerelement-Tags setzen für Steuerelemente in Windows-Form frmPrideTorAbout
-            Tag = New PrideTor.ControlsTT.ControlDescription(2000, , ThisApp.DisplayName)
+            Tag = New PrideTor.ControlsTT.ControlDescription(2000, 0, ThisApp.DisplayName)
             ' Each ID here matches a case in GetResource. For example, 2002 gives "&OK" for
             ' the close button.
             cmdClose.Tag = New PrideTor.ControlsTT.ControlDescription(2002)
@@ -22,7 +22,7 @@ Partial Friend Class PrideTorAboutForm
             lblLegal.Tag = New PrideTor.ControlsTT.ControlDescription(2003)
 
             ' Attribut Tooltiptext für Steuerelemente in Windows-Formular "frmAbout" setzen
-            PrideTor.ControlsTT.LabelControls(Me)
+            PrideTor.ControlsTT.LabelControls(Me, New ToolTip)
 
             ' Formatvorlage für Produktname
             MyProductName = "{0} ({1}) {2}"

@@ -1,7 +1,7 @@
-Imports PrideTor
-Imports PrideTor.ControlsTT
-Imports PrideTor.Support
-Imports PrideTorLicense
+Imports OLKeeper4.PrideTor
+Imports OLKeeper4.PrideTor.ControlsTT
+Imports OLKeeper4.PrideTor.Support
+Imports OLKeeper4.PrideTorLicense
 
 ''' <summary>
 ''' Licence dialog. It implements IControlResource so its controls get their German or English text
@@ -260,7 +260,7 @@ Friend Class PrideTorLicenseForm
 
 #Region "Private Methods"
     Private Sub CallWebshop()
-        Process.Start(ThisApp.WebShop)
+        Process.OpenWebsite(ThisApp.WebShop)
     End Sub
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports OLKeeper4.PrideTor
 Imports Microsoft.Office.Core
-Imports Microsoft.Office.Interop
+Imports Outlook = Microsoft.Office.Interop.Outlook
 
 Friend Class PrideTorMenu
 
@@ -329,7 +329,7 @@ Friend Class PrideTorMenu
 		Private _TagTooltip As Integer
 		Protected disposed As Boolean = False 'Flag: Has Dispose already been called?
 
-		Friend Sub New(ByVal lParentPtr As Commandbar, ByVal Name As String, ByVal BeginGroup As Boolean, ByVal TagCaption As Integer, ByVal TagTooltip As Integer, Optional ByVal Style As MsoButtonStyle = Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption)
+		Friend Sub New(ByVal lParentPtr As Commandbar, ByVal Name As String, ByVal BeginGroup As Boolean, ByVal TagCaption As Integer, Optional ByVal TagTooltip As Integer = 0, Optional ByVal Style As MsoButtonStyle = Microsoft.Office.Core.MsoButtonStyle.msoButtonCaption)
 			Me.m_ParentPtr = lParentPtr
 			Me._Name = Name
 			Me._BeginGroup = BeginGroup

@@ -3,16 +3,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports VB = Microsoft.VisualBasic
 
-Imports PrideTor = PrideTor040.Shared
-Imports PrideTorLicense = PrideTor040.License
-Imports PrideTorMenu = PrideTor040.Menu
-Imports PrideTorXml = PrideTor040.XML
-Imports PrideTorDb = PrideTor040.Db
-Imports PrideTorSql = PrideTor040.SqlServer
-Imports PrideTorCrypt = PrideTor040.Crypt
-Imports PrideTorData = PrideTor040.PublicData
-Imports PrideTorMapi = PrideTor040.Mapi
-Imports ThisApp = [Assembly].Program
 Imports MsOutlook = Microsoft.Office.Interop.Outlook
 Imports Office = Microsoft.Office.Core
 
@@ -46,6 +36,7 @@ Friend Class PrideTorOutlook
             PrideTor.Outlook.MsOutlook = Host
             ' "mapi" is the only namespace type Outlook accepts.
             PrideTor.Outlook.MsSession = Host.GetNamespace("mapi")
+            PrideTor.Language.LangId = Host.LanguageSettings.LanguageID(Office.MsoAppLanguageID.msoLanguageIDUI)
 
             '=== Initialize the settings
             Try

@@ -1,6 +1,6 @@
 Option Explicit On
 
-Imports PrideTorMenu
+Imports OLKeeper4.PrideTorMenu
 
 Class ThisApp
 
@@ -253,7 +253,7 @@ Class ThisApp
           Dim Form As New PrideTorAboutForm
           Form.Display()
         Case "License"
-          Dim LicensenForm As New PrideTorLicense.PrideTorLicenseForm
+          Dim LicensenForm As New PrideTorLicenseForm
           Dim SupportMail As PrideTor.Support.SupportMail = LicensenForm.DisplayLicenseManager()
           If SupportMail IsNot Nothing Then
             SupportMail.Display()
@@ -554,7 +554,7 @@ Class ThisApp
     End Sub
 
     Friend Function Parent() As PrideTorOutlook.Explorer
-      Return PrideTorOutlook.Explorers(_Key)
+      Return PrideTorOutlook.Explorers.Item(_Key)
     End Function
 
   End Class
@@ -619,7 +619,7 @@ Class ThisApp
     End Sub
 
     Friend Function Parent() As PrideTorOutlook.Inspector
-      Return PrideTorOutlook.Inspectors(_Key)
+      Return PrideTorOutlook.Inspectors.Item(_Key)
     End Function
 
   End Class

@@ -1,5 +1,5 @@
-Imports PrideTor.ControlsTT
-Imports PrideTor.Language
+Imports OLKeeper4.PrideTor.ControlsTT
+Imports OLKeeper4.PrideTor.Language
 
 ''' <summary>
 ''' A modal options dialog. The caller reads OKClicked to learn whether the settings were saved.

@@ -1,0 +1,29 @@
+Public Class StartTests
+  Implements IDisposable
+
+  Public Sub New()
+    OutlookSession.ClearMachine()
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    OutlookSession.ClearMachine()
+  End Sub
+
+  Private Shared Function Labels(ByVal Outlook As OutlookSession) As String()
+    Return Outlook.Explorer.Window.Ribbon.Controls.OfType(Of Button).Select(Function(b) b.Text).ToArray()
+  End Function
+
+  <Fact>
+  Public Sub RibbonTabIsGermanWithLanguage1031()
+    Using Outlook As New OutlookSession(Language:=1031)
+      Assert.Equal({"Einstellungen", "Info", "Lizenzverwaltung", "Support"}, Labels(Outlook))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub RibbonTabIsEnglishWithLanguage1033()
+    Using Outlook As New OutlookSession(Language:=1033)
+      Assert.Equal({"Settings", "About", "License Management", "Support"}, Labels(Outlook))
+    End Using
+  End Sub
+End Class
