@@ -25,6 +25,26 @@ Friend Class PrideTorLicense
         Enum FeaturesEnum As Integer
             feBasic = 1
         End Enum
+
+        ''' <summary>
+        ''' The product's licence values: a 30-day trial and a 30-day update trial, a reminder in
+        ''' the trial's last 5 days, and the one feature feBasic of major version 4.
+        ''' </summary>
+        Friend Sub New()
+            Me.m_Mask = "Ea7Fm4lQoghtf0BGsREs7mCJ7aHd7GUYjBVnyRLl3nPvaCn13t5rQ9UhqBrqmXqr"
+            Me.m_ProjectID = ThisApp.ProjectId
+            Me.m_ProductID = "WPS8XkYPPegLDOW7sawnveqNoJeSUJZK"
+            Me.m_AppPublished = New Date(2026, 12, 1)
+            Me.m_MaxDays = 30
+            Me.m_UpdadeDays = 30
+            Me.m_ReminderDays = 5
+            Me.m_HiddenMsgSubject = "PrideTor " & Me.m_ProjectID
+            Me.m_FreeBasicForPrivateUsers = False
+            Me.m_DefaultMajorVersion = 4
+            Me.m_DemoAccessAllowed = 1
+            Me.m_Features = New Collection
+            Me.AddFeature(FeaturesEnum.feBasic, 4, True, License.LicenseStateEnum.lsBasic)
+        End Sub
         Friend Function GetFeatureName(ByVal Index As FeaturesEnum) As String
             Select Case Index
                 Case FeaturesEnum.feBasic : Return "basic"

@@ -243,15 +243,13 @@ Namespace Microsoft.Office.Interop.Outlook
       _App.LastActive = Me
     End Sub
 
+    ''' <summary>The state Outlook last gave the window (an X server without a window manager keeps none).</summary>
     Public Property WindowState As OlWindowState
       Get
-        Select Case Window.WindowState
-          Case FormWindowState.Minimized : Return OlWindowState.olMinimized
-          Case FormWindowState.Maximized : Return OlWindowState.olMaximized
-          Case Else : Return OlWindowState.olNormalWindow
-        End Select
+        Return _WindowState
       End Get
       Set(ByVal value As OlWindowState)
+        _WindowState = value
         Select Case value
           Case OlWindowState.olMinimized : Window.WindowState = FormWindowState.Minimized
           Case OlWindowState.olMaximized : Window.WindowState = FormWindowState.Maximized
@@ -259,6 +257,7 @@ Namespace Microsoft.Office.Interop.Outlook
         End Select
       End Set
     End Property
+    Private _WindowState As OlWindowState = OlWindowState.olNormalWindow
 
     ''' <summary>Close is raised while Explorers still counts this explorer; then it leaves.</summary>
     Private Sub Closed()

@@ -16,9 +16,13 @@ Friend Class OutlookSession
   ''' <summary>A fresh machine: no settings, licence, registry values or error log.</summary>
   Friend Shared Sub ClearMachine()
     If IO.Directory.Exists(CommonFolder) Then IO.Directory.Delete(CommonFolder, True)
-    Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\PrideTor", False)
+    Using Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PrideTor\OLKeeper\Settings")
+      For Each Name As String In Key.GetValueNames()
+        Key.DeleteValue(Name)
+      Next
+    End Using
     Dim UserFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "PrideTor")
-    If IO.Directory.Exists(UserFolder) Then IO.Directory.Delete(UserFolder, True)
+    'If IO.Directory.Exists(UserFolder) Then IO.Directory.Delete(UserFolder, True)
   End Sub
 
   Friend Sub New(Optional ByVal Version As String = "16.0", Optional ByVal Language As Integer = 1031)

@@ -1,3 +1,5 @@
+Imports Ol = Microsoft.Office.Interop.Outlook
+
 Public Class StartTests
   Implements IDisposable
 
@@ -24,6 +26,18 @@ Public Class StartTests
   Public Sub RibbonTabIsEnglishWithLanguage1033()
     Using Outlook As New OutlookSession(Language:=1033)
       Assert.Equal({"Settings", "About", "License Management", "Support"}, Labels(Outlook))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub NoCommandbarHidesTheTabButKeepsTheCloseCommand()
+    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
+    IO.File.WriteAllText(OutlookSession.SettingsFile, "[default]" & vbLf & "CloseButton=1" & vbLf & "[common]" & vbLf & "NoCommandbar=1" & vbLf)
+    Using Outlook As New OutlookSession()
+      Assert.Empty(Labels(Outlook))
+      Outlook.Explorer.Window.FileClose.PerformClick()
+      Assert.Equal(Ol.OlWindowState.olMinimized, Outlook.Explorer.WindowState)
+      Assert.False(Outlook.Host.HasEnded)
     End Using
   End Sub
 End Class
