@@ -1081,6 +1081,14 @@ Partial Friend Class PrideTor
 
       Dim acl As AuthorizationRuleCollection
 
+      ' Without access-control lists, a path that is not read-only grants every right.
+      If Not PlatformHasAccessControlLists() Then
+        For Each Right As AccessRight In pRights.Values
+          Right.Allow = (pFileInfo.Attributes And FileAttributes.ReadOnly) = 0
+        Next
+        Exit Sub
+      End If
+
       If pUser.User Is Nothing Then
         Exit Sub
       End If
@@ -1157,6 +1165,18 @@ Partial Friend Class PrideTor
         Next
       End If
     End Sub
+
+    ''' <summary>
+    ''' False where the platform has no user SID to match rules against, as Mono on Linux.
+    ''' </summary>
+    Private Function PlatformHasAccessControlLists() As Boolean
+      Try
+        Dim Sid As SecurityIdentifier = pUser.User
+        Return True
+      Catch ex As Exception When TypeOf ex Is NotImplementedException OrElse TypeOf ex Is PlatformNotSupportedException
+        Return False
+      End Try
+    End Function
 
     ''' <summary>
     ''' Clears all flags. This is used when Path is empty.

@@ -40,4 +40,19 @@ Public Class StartTests
       Assert.False(Outlook.Host.HasEnded)
     End Using
   End Sub
+
+  <Fact>
+  Public Sub AboutShowsProductVersionBitnessAndEula()
+    Using Outlook As New OutlookSession()
+      Dim Product As String = "", Eula As String = ""
+      OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
+                                                       Product = Form.lblProductName.Text
+                                                       Eula = Form.txtEula.Text
+                                                       Form.cmdClose.PerformClick()
+                                                     End Sub)
+      Outlook.RibbonButton("About").PerformClick()
+      Assert.Equal("OLKeeper (4.0.0.0) 64-bit", Product)
+      Assert.Contains("Lizenzvertrag", Eula)
+    End Using
+  End Sub
 End Class
