@@ -45,8 +45,11 @@ Friend Class OutlookSession
     Return Explorer.Window.Ribbon.Controls.OfType(Of Button).First(Function(b) b.Name = Id)
   End Function
 
-  ''' <summary>Runs Action on the first shown form of type T, from the message loop that shows it.</summary>
-  Friend Shared Sub WhenShown(Of T As Form)(ByVal Action As Action(Of T))
+  ''' <summary>
+  ''' Runs Action on the first shown form of type T, from the message loop that shows it, until the
+  ''' returned timer is disposed.
+  ''' </summary>
+  Friend Shared Function WhenShown(Of T As Form)(ByVal Action As Action(Of T)) As IDisposable
     Dim Timer As New Timer With {.Interval = 50}
     AddHandler Timer.Tick, Sub()
                              Dim Shown As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
@@ -55,7 +58,8 @@ Friend Class OutlookSession
                              Action(Shown)
                            End Sub
     Timer.Start()
-  End Sub
+    Return Timer
+  End Function
 
   Friend Shared Sub PumpUntil(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 20)
     Dim Until As Date = Now.AddSeconds(Seconds)

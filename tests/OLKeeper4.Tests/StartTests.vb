@@ -45,12 +45,13 @@ Public Class StartTests
   Public Sub AboutShowsProductVersionBitnessAndEula()
     Using Outlook As New OutlookSession()
       Dim Product As String = "", Eula As String = ""
-      OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
-                                                       Product = Form.lblProductName.Text
-                                                       Eula = Form.txtEula.Text
-                                                       Form.cmdClose.PerformClick()
-                                                     End Sub)
-      Outlook.RibbonButton("About").PerformClick()
+      Using OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
+                                                             Product = Form.lblProductName.Text
+                                                             Eula = Form.txtEula.Text
+                                                             Form.cmdClose.PerformClick()
+                                                           End Sub)
+        Outlook.RibbonButton("About").PerformClick()
+      End Using
       Assert.Equal("OLKeeper (4.0.0.0) 64-bit", Product)
       Assert.Contains("Lizenzvertrag", Eula)
     End Using

@@ -23,11 +23,12 @@ Public Class ToolbarTests
       Dim Buttons As ToolStripItem() = Bar(Outlook).Strip.Items.Cast(Of ToolStripItem).ToArray()
       Assert.Equal({"Einstellungen", "Info", "Lizenzverwaltung", "Support"}, Buttons.Select(Function(b) b.Text))
       Dim Shown As Boolean
-      OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
-                                                       Shown = True
-                                                       Form.Close()
-                                                     End Sub)
-      Buttons(1).PerformClick()
+      Using OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
+                                                             Shown = True
+                                                             Form.Close()
+                                                           End Sub)
+        Buttons(1).PerformClick()
+      End Using
       Assert.True(Shown)
     End Using
   End Sub
