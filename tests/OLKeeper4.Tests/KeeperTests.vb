@@ -84,4 +84,22 @@ Public Class KeeperTests
       Assert.Equal(1, Outlook.Host.Application.Explorers.Count)
     End Using
   End Sub
+
+  <Fact>
+  Public Sub ExpiredTrialStandsAsideAndOutlookClosesWithoutAsking()
+    Using Outlook As New OutlookSession()
+      OutlookSession.MoveTrialStartBack(31)
+    End Using
+    Using Outlook As New OutlookSession()
+      Dim Expired As Boolean
+      Using OutlookSession.WhenShown(Of PrideTorLicenseForm)(Sub(Form)
+                                                               Expired = Form.lblLicense.Text = "** Testzeit beendet **"
+                                                               Form.Close()
+                                                             End Sub)
+        CloseOutlook(Outlook, True)
+      End Using
+      Assert.True(Expired)
+      Assert.True(Outlook.Host.HasEnded)
+    End Using
+  End Sub
 End Class

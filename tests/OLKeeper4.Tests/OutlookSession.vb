@@ -61,6 +61,15 @@ Friend Class OutlookSession
     Return Timer
   End Function
 
+  ''' <summary>
+  ''' Moves the trial's first run back by Days, through the licence code's own version-info storage,
+  ''' which the next start reads.
+  ''' </summary>
+  Friend Shared Sub MoveTrialStartBack(ByVal Days As Integer)
+    OLKeeper4.PrideTorLicense.License.AppFirstInstalled.AppFirstRun = Today.AddDays(-Days)
+    GetType(OLKeeper4.PrideTorLicense.License).GetMethod("WriteVersionInfo", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, New Object() {Nothing, True})
+  End Sub
+
   Friend Shared Sub PumpUntil(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 20)
     Dim Until As Date = Now.AddSeconds(Seconds)
     Do Until Condition()
