@@ -16,7 +16,7 @@ Friend Class OutlookSession
   ''' <summary>A fresh machine: no settings, licence, registry values or error log.</summary>
   Friend Shared Sub ClearMachine()
     If IO.Directory.Exists(CommonFolder) Then IO.Directory.Delete(CommonFolder, True)
-    Using Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PrideTor\OLKeeper\Settings")
+    Using Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PrideTor\OLKeeper\Settings\")
       For Each Name As String In Key.GetValueNames()
         Key.DeleteValue(Name)
       Next
