@@ -343,7 +343,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
     ''' <summary>A plain window with the recipients, subject, attachments and body.</summary>
     Public Sub Display(Optional ByVal Modal As Object = Nothing)
-      _Window = New Form With {.Text = Subject, .Size = New Drawing.Size(600, 450)}
+      _Window = New Form With {.Text = Subject, .Size = New Drawing.Size(600, 450), .Tag = Me}
       Dim Head As New Label With {.Dock = DockStyle.Top, .AutoSize = True}
       Head.Text = "To: " & String.Join("; ", Recipients.List.Select(Function(r) r.Name)) & vbNewLine &
                   "Subject: " & Subject & vbNewLine &

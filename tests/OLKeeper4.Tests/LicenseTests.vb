@@ -54,4 +54,50 @@ Public Class LicenseTests
       End Using
     Next
   End Sub
+
+  ''' <summary>The licence manager's Install with that file; returns the message it shows.</summary>
+  Private Shared Function Install(ByVal Outlook As OutlookSession, ByVal File As String) As String
+    Dim Message As String = Nothing
+    Using FileDialog As IDisposable = OutlookSession.WhenShown(Of Form)(Sub(Dialog)
+                                              Dialog.Controls.OfType(Of ComboBox).First(Function(c) c.Text = "license.txt").Text = File
+                                              Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                            End Sub, "DialogForm"),
+          MessageBox As IDisposable = OutlookSession.WhenShown(Of Form)(Sub(Box)
+                                              Message = CStr(Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Box))
+                                              Box.Close()
+                                            End Sub, "MessageBoxForm")
+      LicenseManager(Outlook, Sub(Form)
+                                Form.BeginInvoke(New Action(Sub()
+                                                              Form.cmdInstall.PerformClick()
+                                                              Form.Close()
+                                                            End Sub))
+                              End Sub)
+    End Using
+    Return Message
+  End Function
+
+  Private Shared Function NewFile(ByVal Name As String, ByVal Content As String) As String
+    Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+    IO.Directory.CreateDirectory(Folder)
+    IO.File.WriteAllText(IO.Path.Combine(Folder, Name), Content)
+    Return IO.Path.Combine(Folder, Name)
+  End Function
+
+  <Fact>
+  Public Sub InstallRefusesAFileNotNamedLicenseTxt()
+    Using Outlook As New OutlookSession()
+      Assert.Equal("Die Datei muss den Namen 'license.txt' haben.", Install(Outlook, NewFile("lizenz.txt", "v: 5, id: 1")))
+      Assert.False(IO.File.Exists(OutlookSession.CommonFolder & "license.txt"))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub UnreadableLicenseIsInstalledReportedAtTheNextVerifyAndTheTrialStays()
+    Using Outlook As New OutlookSession()
+      Assert.StartsWith("Die Lizenzdatei wurde installiert.", Install(Outlook, NewFile("license.txt", "no licence")))
+      Assert.Equal("no licence", IO.File.ReadAllText(OutlookSession.CommonFolder & "license.txt"))
+      Assert.Contains("Die Lizenzdatei kann leider nicht gelesen werden.", IO.File.ReadAllText(OLKeeper4.PrideTor.Log.Fullname.Replace("\"c, "/"c)))
+      Assert.Equal("** Demo-Version, läuft in 30 Tagen ab **", LicenseManager(Outlook))
+    End Using
+  End Sub
 End Class

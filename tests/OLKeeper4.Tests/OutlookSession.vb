@@ -13,6 +13,11 @@ Friend Class OutlookSession
 
   Friend ReadOnly Host As OutlookStandIn.Host
 
+  ''' <summary>The mail that the stand-in Outlook shows last, or Nothing.</summary>
+  Friend Shared Function ShownMail() As Ol.MailItem
+    Return Application.OpenForms.Cast(Of Form).Select(Function(f) f.Tag).OfType(Of Ol.MailItem).LastOrDefault()
+  End Function
+
   ''' <summary>A fresh machine: no settings, licence, registry values or error log.</summary>
   Friend Shared Sub ClearMachine()
     If IO.Directory.Exists(CommonFolder) Then IO.Directory.Delete(CommonFolder, True)
@@ -49,10 +54,10 @@ Friend Class OutlookSession
   ''' Runs Action on the first shown form of type T, from the message loop that shows it, until the
   ''' returned timer is disposed.
   ''' </summary>
-  Friend Shared Function WhenShown(Of T As Form)(ByVal Action As Action(Of T)) As IDisposable
+  Friend Shared Function WhenShown(Of T As Form)(ByVal Action As Action(Of T), Optional ByVal TypeName As String = Nothing) As IDisposable
     Dim Timer As New Timer With {.Interval = 50}
     AddHandler Timer.Tick, Sub()
-                             Dim Shown As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                             Dim Shown As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso (TypeName Is Nothing OrElse f.GetType().Name = TypeName))
                              If Shown Is Nothing Then Exit Sub
                              Timer.Stop()
                              Action(Shown)
