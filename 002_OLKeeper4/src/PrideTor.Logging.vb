@@ -92,9 +92,9 @@ Partial Class PrideTor
         If AddTime Then
           [DateTime].AddTimeStamp(Msg)
         End If
+        ' May turn the append into a full rewrite once the size limit is reached.
+        If Append Then LimitFileSize(Msg, File, Append)
         If Append Then
-          ' May turn the append into a full rewrite once the size limit is reached.
-          LimitFileSize(Msg, File, Append)
           fs = New FileStream(File, FileMode.Append, FileAccess.Write)
         Else
           fs = New FileStream(File, FileMode.OpenOrCreate, FileAccess.ReadWrite)

@@ -641,7 +641,12 @@ Partial Friend Class PrideTor
       Dim p As New System.Diagnostics.ProcessStartInfo
       p.WindowStyle = WindowStyle
       p.FileName = Url
-      Return Global.System.Diagnostics.Process.Start(p)
+      Try
+        Return Global.System.Diagnostics.Process.Start(p)
+      Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+        ' Mono's shell does not open URLs here; xdg-open is the desktop's URL opener.
+        Return Global.System.Diagnostics.Process.Start("xdg-open", Url)
+      End Try
     End Function
 
     ''' <summary>
