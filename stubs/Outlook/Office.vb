@@ -60,25 +60,15 @@ Namespace Microsoft.Office.Core
   End Class
 
   Public Class COMAddIns
-    Implements IEnumerable
-    Friend ReadOnly List As New List(Of COMAddIn)
-    Public ReadOnly Property Count As Integer
-      Get
-        Return List.Count
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return List.GetEnumerator()
-    End Function
+    Inherits StandInCollection(Of COMAddIn)
   End Class
 
   Public Class CommandBars
-    Implements IEnumerable
+    Inherits StandInCollection(Of CommandBar)
 
     ''' <summary>Raised when the user shows or hides a bar.</summary>
     Public Event OnUpdate()
 
-    Private ReadOnly _Bars As New List(Of CommandBar)
     Private ReadOnly _Host As Control
 
     Public Sub New(ByVal Host As Control)
@@ -87,31 +77,20 @@ Namespace Microsoft.Office.Core
 
     Public Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal Position As Object = Nothing, Optional ByVal MenuBar As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBar
       Dim Bar As New CommandBar(Me, CStr(Name))
-      _Bars.Add(Bar)
+      List.Add(Bar)
       _Host.Controls.Add(Bar.Strip)
       If Position IsNot Nothing Then Bar.Position = CType(Position, MsoBarPosition)
       Return Bar
     End Function
 
-    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBar
+    Default Public Overloads ReadOnly Property Item(ByVal Name As String) As CommandBar
       Get
-        If TypeOf Index Is String Then Return _Bars.Find(Function(b) String.Equals(b.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-        Return _Bars(CInt(Index) - 1)
+        Return List.Find(Function(b) String.Equals(b.Name, Name, StringComparison.OrdinalIgnoreCase))
       End Get
     End Property
-
-    Public ReadOnly Property Count As Integer
-      Get
-        Return _Bars.Count
-      End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return _Bars.ToList().GetEnumerator()
-    End Function
 
     Friend Sub Remove(ByVal Bar As CommandBar)
-      _Bars.Remove(Bar)
+      List.Remove(Bar)
       _Host.Controls.Remove(Bar.Strip)
     End Sub
 
@@ -174,7 +153,7 @@ Namespace Microsoft.Office.Core
     End Sub
 
     Public Function FindControl(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Tag As Object = Nothing, Optional ByVal Visible As Object = Nothing, Optional ByVal Recursive As Object = Nothing) As CommandBarControl
-      Return Controls.Items.Find(Function(c) Tag Is Nothing OrElse c.Tag = CStr(Tag))
+      Return Controls.List.Find(Function(c) Tag Is Nothing OrElse c.Tag = CStr(Tag))
     End Function
 
     Public Sub Delete()
@@ -183,8 +162,8 @@ Namespace Microsoft.Office.Core
   End Class
 
   Public Class CommandBarControls
+    Inherits StandInCollection(Of CommandBarControl)
     Private ReadOnly _Bar As CommandBar
-    Friend ReadOnly Items As New List(Of CommandBarControl)
 
     Friend Sub New(ByVal Bar As CommandBar)
       _Bar = Bar
@@ -192,25 +171,13 @@ Namespace Microsoft.Office.Core
 
     Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarControl
       Dim Ctrl As New CommandBarButton(Me)
-      Items.Add(Ctrl)
+      List.Add(Ctrl)
       _Bar.Strip.Items.Add(Ctrl.Button)
       Return Ctrl
     End Function
 
-    Public ReadOnly Property Count As Integer
-      Get
-        Return Items.Count
-      End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
-      Get
-        Return Items(CInt(Index) - 1)
-      End Get
-    End Property
-
     Friend Sub Remove(ByVal Ctrl As CommandBarControl)
-      Items.Remove(Ctrl)
+      List.Remove(Ctrl)
       _Bar.Strip.Items.Remove(Ctrl.Button)
     End Sub
   End Class

@@ -127,40 +127,16 @@ Namespace Microsoft.Office.Interop.Outlook
   End Class
 
   Public Class Folders
-    Implements IEnumerable
-    Friend ReadOnly List As New List(Of MAPIFolder)
-    Public ReadOnly Property Count As Integer
+    Inherits StandInCollection(Of MAPIFolder)
+    Default Public Overloads ReadOnly Property Item(ByVal Name As String) As MAPIFolder
       Get
-        Return List.Count
+        Return List.Find(Function(f) f.Name = Name)
       End Get
     End Property
-    Default Public ReadOnly Property Item(ByVal Index As Object) As MAPIFolder
-      Get
-        If TypeOf Index Is String Then Return List.Find(Function(f) f.Name = CStr(Index))
-        Return List(CInt(Index) - 1)
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return List.GetEnumerator()
-    End Function
   End Class
 
   Public Class Items
-    Implements IEnumerable
-    Friend ReadOnly List As New List(Of Object)
-    Public ReadOnly Property Count As Integer
-      Get
-        Return List.Count
-      End Get
-    End Property
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As Object
-      Get
-        Return List(Index - 1)
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return List.GetEnumerator()
-    End Function
+    Inherits StandInCollection(Of Object)
   End Class
 
   Public Class Selection
@@ -168,12 +144,11 @@ Namespace Microsoft.Office.Interop.Outlook
   End Class
 
   Public Class Explorers
-    Implements IEnumerable
+    Inherits StandInCollection(Of Explorer)
 
     Public Event NewExplorer(ByVal Explorer As Explorer)
 
     Private ReadOnly _App As Application
-    Private ReadOnly _List As New List(Of Explorer)
 
     Friend Sub New(ByVal App As Application)
       _App = App
@@ -181,30 +156,10 @@ Namespace Microsoft.Office.Interop.Outlook
 
     Public Function Add(ByVal Folder As Object, Optional ByVal DisplayMode As Object = Nothing) As Explorer
       Dim Exp As New Explorer(_App, CType(Folder, MAPIFolder))
-      _List.Add(Exp)
+      List.Add(Exp)
       RaiseEvent NewExplorer(Exp)
       Return Exp
     End Function
-
-    Public ReadOnly Property Count As Integer
-      Get
-        Return _List.Count
-      End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As Explorer
-      Get
-        Return _List(Index - 1)
-      End Get
-    End Property
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return _List.ToList().GetEnumerator()
-    End Function
-
-    Friend Sub Remove(ByVal Exp As Explorer)
-      _List.Remove(Exp)
-    End Sub
   End Class
 
   Public Class Explorer
@@ -262,7 +217,7 @@ Namespace Microsoft.Office.Interop.Outlook
     ''' <summary>Close is raised while Explorers still counts this explorer; then it leaves.</summary>
     Private Sub Closed()
       RaiseEvent Close()
-      _App.Explorers.Remove(Me)
+      _App.Explorers.List.Remove(Me)
       If _App.LastActive Is Me Then _App.LastActive = If(_App.Explorers.Count > 0, _App.Explorers(_App.Explorers.Count), Nothing)
       _App.ExplorerClosed()
     End Sub
@@ -290,17 +245,8 @@ Namespace Microsoft.Office.Interop.Outlook
   End Class
 
   Public Class Inspectors
-    Implements IEnumerable
+    Inherits StandInCollection(Of Inspector)
     Public Event NewInspector(ByVal Inspector As Inspector)
-    Private ReadOnly _List As New List(Of Inspector)
-    Public ReadOnly Property Count As Integer
-      Get
-        Return _List.Count
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return _List.GetEnumerator()
-    End Function
   End Class
 
   Public Class Inspector
@@ -355,25 +301,11 @@ Namespace Microsoft.Office.Interop.Outlook
   End Class
 
   Public Class Recipients
-    Implements IEnumerable
-    Friend ReadOnly List As New List(Of Recipient)
+    Inherits StandInCollection(Of Recipient)
     Public Function Add(ByVal Name As String) As Recipient
       Dim Recip As New Recipient(Name)
       List.Add(Recip)
       Return Recip
-    End Function
-    Public ReadOnly Property Count As Integer
-      Get
-        Return List.Count
-      End Get
-    End Property
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As Recipient
-      Get
-        Return List(Index - 1)
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return List.GetEnumerator()
     End Function
   End Class
 
@@ -391,25 +323,11 @@ Namespace Microsoft.Office.Interop.Outlook
   End Class
 
   Public Class Attachments
-    Implements IEnumerable
-    Friend ReadOnly List As New List(Of Attachment)
+    Inherits StandInCollection(Of Attachment)
     Public Function Add(ByVal Source As Object) As Attachment
       Dim Att As New Attachment(CStr(Source))
       List.Add(Att)
       Return Att
-    End Function
-    Public ReadOnly Property Count As Integer
-      Get
-        Return List.Count
-      End Get
-    End Property
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
-      Get
-        Return List(Index - 1)
-      End Get
-    End Property
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-      Return List.GetEnumerator()
     End Function
   End Class
 

@@ -231,20 +231,10 @@ Namespace Redemption
   End Class
 
   Public Class RDOAttachments
-    Private ReadOnly _List As New List(Of RDOAttachment)
-    Public ReadOnly Property Count As Integer
-      Get
-        Return _List.Count
-      End Get
-    End Property
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As RDOAttachment
-      Get
-        Return _List(Index - 1)
-      End Get
-    End Property
+    Inherits StandInCollection(Of RDOAttachment)
     Public Function Add(ByVal Source As Object) As RDOAttachment
       Dim Att As New RDOAttachment With {.AsArray = Source}
-      _List.Add(Att)
+      List.Add(Att)
       Return Att
     End Function
   End Class

@@ -2,20 +2,7 @@ Imports Ol = Microsoft.Office.Interop.Outlook
 
 ''' <summary>Closing Outlook by its Close command or the window's cross, as the settings say.</summary>
 Public Class KeeperTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Private Shared Sub WriteSettings(ByVal Key As String, ByVal Value As Integer)
-    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
-    IO.File.WriteAllText(OutlookSession.SettingsFile, "[default]" & vbLf & Key & "=" & Value & vbLf)
-  End Sub
+  Inherits FreshMachine
 
   ''' <summary>Closes Outlook as the user does; with Button, frmClose asks and that button answers.</summary>
   Private Shared Sub CloseOutlook(ByVal Outlook As OutlookSession, ByVal ByCommand As Boolean, Optional ByVal Button As String = Nothing)
@@ -38,7 +25,7 @@ Public Class KeeperTests
   <InlineData(True, "CloseButton")>
   <InlineData(False, "CrossButton")>
   Public Sub CloseLetsOutlookEnd(ByVal ByCommand As Boolean, ByVal Setting As String)
-    WriteSettings(Setting, 0)
+    WriteSettings("[default]|" & Setting & "=0")
     Using Outlook As New OutlookSession()
       CloseOutlook(Outlook, ByCommand)
       Assert.True(Outlook.Host.HasEnded)
@@ -49,7 +36,7 @@ Public Class KeeperTests
   <InlineData(True, "CloseButton")>
   <InlineData(False, "CrossButton")>
   Public Sub MinimizeKeepsOutlookRunningMinimized(ByVal ByCommand As Boolean, ByVal Setting As String)
-    WriteSettings(Setting, 1)
+    WriteSettings("[default]|" & Setting & "=1")
     Using Outlook As New OutlookSession()
       CloseOutlook(Outlook, ByCommand)
       Assert.False(Outlook.Host.HasEnded)

@@ -1,14 +1,6 @@
 ''' <summary>The trial licence and the licence manager, from the License button.</summary>
 Public Class LicenseTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
+  Inherits FreshMachine
 
   ''' <summary>The licence manager's trial line; Action then acts on the dialog.</summary>
   Private Shared Function LicenseManager(ByVal Outlook As OutlookSession, Optional ByVal Action As Action(Of PrideTorLicenseForm) = Nothing) As String
@@ -35,8 +27,7 @@ Public Class LicenseTests
 
   <Fact>
   Public Sub ReminderInTheTrialsLastDaysIsShownOnceADay()
-    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
-    IO.File.WriteAllText(OutlookSession.SettingsFile, "[default]" & vbLf & "CloseButton=0" & vbLf)
+    WriteSettings("[default]|CloseButton=0")
     Using Outlook As New OutlookSession()
       OutlookSession.MoveTrialStartBack(27)
     End Using

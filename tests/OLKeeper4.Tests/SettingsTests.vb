@@ -2,20 +2,7 @@ Imports OLKeeper4.ThisApp
 
 ''' <summary>settings.ini, read at the start and shown and saved by the Settings dialog.</summary>
 Public Class SettingsTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Private Shared Sub WriteSettings(ByVal Ini As String)
-    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
-    IO.File.WriteAllText(OutlookSession.SettingsFile, Ini.Replace("|", vbLf))
-  End Sub
+  Inherits FreshMachine
 
   ''' <summary>Opens Settings from the ribbon and runs Action on the dialog.</summary>
   Private Shared Sub WithSettingsDialog(ByVal Outlook As OutlookSession, ByVal Action As Action(Of frmOption))

@@ -1,15 +1,7 @@
 Imports Ol = Microsoft.Office.Interop.Outlook
 
 Public Class StartTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
+  Inherits FreshMachine
 
   Private Shared Function Labels(ByVal Outlook As OutlookSession) As String()
     Return Outlook.Explorer.Window.Ribbon.Controls.OfType(Of Button).Select(Function(b) b.Text).ToArray()
@@ -31,8 +23,7 @@ Public Class StartTests
 
   <Fact>
   Public Sub NoCommandbarHidesTheTabButKeepsTheCloseCommand()
-    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
-    IO.File.WriteAllText(OutlookSession.SettingsFile, "[default]" & vbLf & "CloseButton=1" & vbLf & "[common]" & vbLf & "NoCommandbar=1" & vbLf)
+    WriteSettings("[default]|CloseButton=1|[common]|NoCommandbar=1")
     Using Outlook As New OutlookSession()
       Assert.Empty(Labels(Outlook))
       Outlook.Explorer.Window.FileClose.PerformClick()

@@ -1,14 +1,6 @@
 ''' <summary>The support mail, the licence manager's Buy and Help, and the error log.</summary>
 Public Class SupportTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
+  Inherits FreshMachine
 
   Private Shared ReadOnly Property LogFile As String
     Get

@@ -2,15 +2,7 @@ Imports Core = Microsoft.Office.Core
 
 ''' <summary>Outlook before 2010: the OLKeeper toolbar instead of the ribbon tab.</summary>
 Public Class ToolbarTests
-  Implements IDisposable
-
-  Public Sub New()
-    OutlookSession.ClearMachine()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    OutlookSession.ClearMachine()
-  End Sub
+  Inherits FreshMachine
 
   Private Shared Function Bar(ByVal Outlook As OutlookSession) As Core.CommandBar
     Return Outlook.Explorer.CommandBars.Cast(Of Core.CommandBar).Single()
@@ -46,8 +38,7 @@ Public Class ToolbarTests
 
   <Fact>
   Public Sub ToolbarPositionIsKeptOverARestart()
-    IO.Directory.CreateDirectory(OutlookSession.CommonFolder)
-    IO.File.WriteAllText(OutlookSession.SettingsFile, "[default]" & vbLf & "CrossButton=0" & vbLf)
+    WriteSettings("[default]|CrossButton=0")
     Using Outlook As New OutlookSession(Version:="12.0")
       Bar(Outlook).Position = Core.MsoBarPosition.msoBarBottom
       Bar(Outlook).Left = 40
