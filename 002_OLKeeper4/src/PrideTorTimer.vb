@@ -2,11 +2,10 @@ Option Explicit On
 
 ''' <summary>
 ''' Raises Elapsed Interval milliseconds after Start: once, or every Interval with AutoReset. It is
-''' raised on the thread that called Start, through that thread's message loop, unless Background
-''' is set, which raises it on a thread of the pool.
+''' raised on the thread that called Start, through that thread's message loop, so a handler may
+''' show dialogs; with Background it is raised on a thread of the pool instead.
 ''' </summary>
 Friend Class PrideTorTimer
-  Implements IDisposable
 
   Friend Event Elapsed()
 
@@ -24,20 +23,9 @@ Friend Class PrideTorTimer
     End If
   End Sub
 
-  Friend Sub [Stop]()
-    _Timer.Stop()
-    If _BackgroundTimer IsNot Nothing Then _BackgroundTimer.Dispose()
-    _BackgroundTimer = Nothing
-  End Sub
-
   Private Sub _Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _Timer.Tick
     If Not _AutoReset Then _Timer.Stop()
     RaiseEvent Elapsed()
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    [Stop]()
-    _Timer.Dispose()
   End Sub
 
 End Class

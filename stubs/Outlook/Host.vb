@@ -33,8 +33,7 @@ Namespace OutlookStandIn
       Dim AddInType As Type = AddInAssembly.GetExportedTypes().First(Function(t) GetType(Extensibility.IDTExtensibility2).IsAssignableFrom(t))
       AddIn = CType(Activator.CreateInstance(AddInType), Extensibility.IDTExtensibility2)
       Dim Description As AssemblyDescriptionAttribute = AddInAssembly.GetCustomAttribute(Of AssemblyDescriptionAttribute)()
-      Dim Info As New Core.COMAddIn With {.ProgId = AddInType.FullName, .Object = AddIn,
-                                          .Description = If(Description Is Nothing, AddInType.FullName, Description.Description)}
+      Dim Info As New Core.COMAddIn With {.Description = If(Description Is Nothing, AddInType.FullName, Description.Description)}
       Application.COMAddIns.List.Add(Info)
 
       Dim Custom As Array = New Object() {}

@@ -55,8 +55,6 @@ Namespace Microsoft.Office.Core
   Public Class COMAddIn
     Public Property Description As String = ""
     Public Property Connect As Boolean
-    Public Property ProgId As String = ""
-    Public Property [Object] As Object
   End Class
 
   Public Class COMAddIns

@@ -187,12 +187,6 @@ Namespace Microsoft.Office.Interop.Outlook
       AddHandler Window.FormClosed, Sub() Closed()
     End Sub
 
-    Public ReadOnly Property Caption As String
-      Get
-        Return Window.Text
-      End Get
-    End Property
-
     Public Sub Display()
       Window.Show()
       _App.LastActive = Me
@@ -278,13 +272,6 @@ Namespace Microsoft.Office.Interop.Outlook
         _Body = value
         _BodyBox.Text = value
       End Set
-    End Property
-
-    ''' <summary>The window that Display shows, or Nothing before.</summary>
-    Public ReadOnly Property Window As Form
-      Get
-        Return _Window
-      End Get
     End Property
 
     ''' <summary>A plain window with the recipients, subject, attachments and body.</summary>

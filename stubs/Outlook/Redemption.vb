@@ -223,10 +223,8 @@ Namespace Redemption
     Public ReadOnly Property EntryID As String = Guid.NewGuid().ToString("N").ToUpper()
     Public Property Subject As String = ""
     Public ReadOnly Property Attachments As New RDOAttachments
-    ''' <summary>How often the message was saved.</summary>
-    Public ReadOnly Property Saved As Integer
+    ''' <summary>The message already stands in the mailbox, which lives in memory.</summary>
     Public Sub Save()
-      _Saved += 1
     End Sub
   End Class
 
