@@ -32,18 +32,15 @@ Public Class Application
   Private Class Callback
     Friend Name As String
     Friend Handler As IOutlookClose
-    Friend VersionName As String
     Friend DebugMode As Boolean
   End Class
 
   Private ReadOnly _Callbacks As New List(Of Callback)
-  Private ReadOnly _LangId As Integer
 
   ''' <summary>
   ''' Wraps the host's explorers, so that closing the last one is caught.
   ''' </summary>
   Public Sub New(ByVal Host As Outlook.Application, ByVal AddInInst As Object, ByVal LangId As Integer)
-    _LangId = LangId
     ThisApp.Application.Keeper = Me
     ThisApp.Application.Closing = False
     PrideTorOutlook.Application.Startup(Host)
@@ -55,8 +52,7 @@ Public Class Application
   ''' </summary>
   Public Sub AddPrideTorCallback(ByVal Args() As Object)
     If Not modPwd.Check(CStr(Args(3))) Then Exit Sub
-    _Callbacks.Add(New Callback With {.Name = CStr(Args(0)), .Handler = CType(Args(1), IOutlookClose),
-                                      .VersionName = CStr(Args(2)), .DebugMode = CBool(Args(4))})
+    _Callbacks.Add(New Callback With {.Name = CStr(Args(0)), .Handler = CType(Args(1), IOutlookClose), .DebugMode = CBool(Args(4))})
   End Sub
 
   Public Sub RemoveCallback(ByVal Name As String)

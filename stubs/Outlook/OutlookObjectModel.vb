@@ -8,7 +8,6 @@ Namespace Microsoft.Office.Interop.Outlook
 
   Public Enum OlDefaultFolders
     olFolderOutbox = 4
-    olFolderSentMail = 5
     olFolderInbox = 6
   End Enum
 
