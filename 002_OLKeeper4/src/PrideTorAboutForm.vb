@@ -65,7 +65,7 @@ Partial Friend Class PrideTorAboutForm
         Try
             ' The web shop address is handed to the shell, which opens it with the default
             ' handler. If there is no handler or the address is invalid, a message is shown.
-            System.Diagnostics.Process.Start(ThisApp.WebShop)
+            PrideTor.Process.OpenWebsite(ThisApp.WebShop)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, Nothing)
         End Try

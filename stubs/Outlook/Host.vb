@@ -142,12 +142,18 @@ Namespace OutlookStandIn
 
     ''' <summary>
     ''' Outlook.exe [add-in.dll]: starts the stand-in with that add-in, by default OLKeeper4.dll
-    ''' beside it, and runs until Outlook ends.
+    ''' beside it, and runs until Outlook ends. It runs in an application domain of its own, which,
+    ''' as under Outlook, whose process is no .NET program, has no entry assembly.
     ''' </summary>
     <STAThread>
     Public Shared Sub Main(ByVal Args() As String)
-      Dim Path As String = If(Args.Length > 0, Args(0), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "OLKeeper4.dll"))
-      Dim Outlook As New Host(Assembly.LoadFrom(Path))
+      Dim Domain As AppDomain = AppDomain.CreateDomain("Outlook", Nothing, AppDomain.CurrentDomain.SetupInformation)
+      Domain.SetData("AddIn", If(Args.Length > 0, Args(0), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "OLKeeper4.dll")))
+      Domain.DoCallBack(AddressOf Run)
+    End Sub
+
+    Private Shared Sub Run()
+      Dim Outlook As New Host(Assembly.LoadFrom(CStr(AppDomain.CurrentDomain.GetData("AddIn"))))
       AddHandler Outlook.Ended, Sub() System.Windows.Forms.Application.ExitThread()
       System.Windows.Forms.Application.Run()
     End Sub

@@ -40,19 +40,48 @@ Public Class SupportTests
     End Using
   End Sub
 
-  <Fact>
-  Public Sub LicenseManagersBuyOpensTheWebShop()
+  ''' <summary>
+  ''' Puts a system URL opener on the PATH that writes the URL it is handed to the returned file.
+  ''' </summary>
+  Private Shared Function UrlOpener() As String
     Dim Bin As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
     IO.Directory.CreateDirectory(Bin)
     IO.File.WriteAllText(Bin & "/xdg-open", "#!/bin/sh" & vbLf & "echo ""$@"" > " & Bin & "/opened" & vbLf)
     Shell("chmod +x " & Bin & "/xdg-open", AppWinStyle.Hide, True)
     Environment.SetEnvironmentVariable("PATH", Bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+    Return Bin & "/opened"
+  End Function
+
+  <Fact>
+  Public Sub LicenseManagersBuyOpensTheWebShop()
+    Dim Opened As String = UrlOpener()
     Using Outlook As New OutlookSession()
       Using OutlookSession.WhenShown(Of PrideTorLicenseForm)(Sub(Form) Form.cmdBuy.PerformClick())
         Outlook.RibbonButton("License").PerformClick()
       End Using
-      OutlookSession.PumpUntil(Function() IO.File.Exists(Bin & "/opened"))
-      Assert.Equal("http://www.product-site.example/products/olkeeper", IO.File.ReadAllText(Bin & "/opened").Trim())
+      OutlookSession.PumpUntil(Function() IO.File.Exists(Opened))
+      Assert.Equal("http://www.product-site.example/products/olkeeper", IO.File.ReadAllText(Opened).Trim())
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub AboutsLogoOpensTheWebShopWithoutAMessage()
+    Dim Opened As String = UrlOpener()
+    Dim Message As String = Nothing
+    Using Outlook As New OutlookSession()
+      Using MessageBox As IDisposable = OutlookSession.WhenShown(Of Form)(Sub(Box)
+                                                                           Message = Box.Text
+                                                                           Box.Close()
+                                                                         End Sub, "MessageBoxForm"),
+            About As IDisposable = OutlookSession.WhenShown(Of PrideTorAboutForm)(Sub(Form)
+                                                                                   GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Form.img, New Object() {EventArgs.Empty})
+                                                                                   Form.cmdClose.PerformClick()
+                                                                                 End Sub)
+        Outlook.RibbonButton("About").PerformClick()
+      End Using
+      OutlookSession.PumpUntil(Function() IO.File.Exists(Opened))
+      Assert.Equal("http://www.product-site.example/products/olkeeper", IO.File.ReadAllText(Opened).Trim())
+      Assert.Null(Message)
     End Using
   End Sub
 
