@@ -34,7 +34,7 @@ Partial Class PrideTorOutlook
         Protected Overridable Sub Dispose(ByVal disposing As Boolean)
             If Not Me.disposed Then
                 Try
-                    _VbExplorer.Close()
+                    If _VbExplorer IsNot Nothing Then _VbExplorer.Close()
                     _VbExplorer = Nothing
                     ' Clearing the WithEvents field unhooks this wrapper from the explorer's
                     ' events.
@@ -132,8 +132,9 @@ Partial Class PrideTorOutlook
                 Dim oOutlook As Outlook.Application = PrideTor.Outlook.MsOutlook
                 If Not oOutlook Is Nothing Then
                     Dim oExplorers As Outlook.Explorers = oOutlook.Explorers
-                    ' The add-in is released only when Outlook reports no explorers left.
-                    If Not oExplorers Is Nothing AndAlso oExplorers.Count = 0 Then
+                    ' The add-in is released when this is the last explorer; Outlook still
+                    ' counts it while its Close event runs.
+                    If Not oExplorers Is Nothing AndAlso oExplorers.Count = 1 Then
                         PrideTorOutlook.Application.Release()
                     End If
                 End If

@@ -18,6 +18,7 @@ Public Class OlkEventsTests
       Action = _Action
     End Sub
     Public Sub Quit() Implements OlkEvents.IOutlookClose.Quit
+      Asked.Add("Quit")
     End Sub
   End Class
 
@@ -72,6 +73,13 @@ Public Class OlkEventsTests
     _Keeper.RemoveCallback("OLKeeper")
     Assert.Equal(CloseResult.Quit, CloseCommand())
     Assert.Empty(Callback.Asked)
+  End Sub
+
+  <Fact>
+  Public Sub ClosingTheLastExplorerQuitsTheCallbacks()
+    Dim Callback As Handler = Register("OLKeeper", CloseResult.Quit)
+    _Outlook.ActiveExplorer().Window.Close()
+    Assert.Equal({"adStop", "Quit"}, Callback.Asked)
   End Sub
 
   <Fact>
