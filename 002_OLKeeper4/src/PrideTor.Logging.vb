@@ -230,7 +230,7 @@ Partial Class PrideTor
     ''' </summary>
     Private Shared Sub LimitFileSize(ByRef Msg As String, ByRef File As String, ByRef Append As Boolean)
       Dim MsgLen As Integer = Msg.Length
-      Dim FileLen As Integer = FileSize
+      Dim FileLen As Integer = If(System.IO.File.Exists(File), CInt(New FileInfo(File).Length), -1)
       Dim OldLog As String = ""
 
       If FileLen > 0 Then

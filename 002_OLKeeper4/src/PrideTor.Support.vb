@@ -149,7 +149,7 @@ Partial Class PrideTor
         sBody = String.Format(sBody, LastLicensedVersion, RunningVersion)
         sBody &= GetResource(4) & LicenseId
         sBody &= vbNewLine
-        sBody &= GetResource(8) & PrideTor.Convert.DateTimeToString(CStr(LicenseDate))
+        sBody &= GetResource(8) & PrideTor.Convert.DateTimeToString(If(LicenseDate.HasValue, CStr(LicenseDate.Value), ""))
         sBody &= vbNewLine
 
         ' The version here omits its last part.

@@ -40,6 +40,15 @@ Public Class SupportTests
     End Using
   End Sub
 
+  <Fact>
+  Public Sub QuoteRequestWithoutALicenceDateIsShown()
+    Using Outlook As New OutlookSession()
+      Call New OLKeeper4.PrideTor.Support().CreateQuoteRequest("", "", "3.0", "4.0", "", Nothing).Display()
+      Assert.Equal("OLKeeper Update Preisanfrage", OutlookSession.ShownMail().Subject)
+      Assert.Contains("Update von Version 3.0 auf Version 4.0", OutlookSession.ShownMail().Body)
+    End Using
+  End Sub
+
   ''' <summary>
   ''' Puts a system URL opener on the PATH that writes the URL it is handed to the returned file.
   ''' </summary>
@@ -96,6 +105,9 @@ Public Class SupportTests
       Assert.Equal(OLKeeper4.ThisApp.Log.MaxFileSize, Log.Length)
       Assert.Contains("Die Lizenzdatei kann leider nicht gelesen werden.", Log)
       Assert.StartsWith("x", Log)
+      Dim Other As String = IO.Path.GetTempPath() & IO.Path.GetRandomFileName() & "/"
+      OLKeeper4.PrideTor.Log.WriteMsg("to another log", True, Other, "other.txt")
+      Assert.Contains("to another log", IO.File.ReadAllText(Other & "other.txt"))
     End Using
   End Sub
 End Class
