@@ -37,11 +37,12 @@ Partial Class PrideTorOutlook
                 ' Call Release on your ThisApp.Application object first.
                 ThisApp.Application.Release()
             Catch ex As System.Exception
+                PrideTor.Log.WriteErr(Err)
             Finally
                 ' Now release the PrideTorOutlook class
                 PrideTor.Outlook.MsSession = Nothing
                 ' The Finally block clears these references even when
-                ' ThisApp.Application.Release throws, because that exception is swallowed.
+                ' ThisApp.Application.Release throws, because that exception is logged and swallowed.
                 PrideTor.Outlook.MsOutlook = Nothing
                 ' Collecting and then waiting for finalizers releases unreferenced COM
                 ' wrappers now instead of at some later collection.

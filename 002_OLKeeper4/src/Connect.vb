@@ -292,7 +292,7 @@ Public Class Connect
         Catch ex As Exception
             PrideTor.Log.WriteErr(Err)
             MsgBox(Err.Description, MsgBoxStyle.Information, Nothing)
-            Return False
+            Return String.Empty
         End Try
 
     End Function

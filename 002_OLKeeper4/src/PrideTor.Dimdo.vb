@@ -340,7 +340,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function GetRowValueString(ByVal Row As Object, ByVal Index As Integer) As String
       If Row Is Nothing Then Return String.Empty
-      If Row.Length < Index Then Return String.Empty
+      If Row.Length <= Index Then Return String.Empty
       If TypeOf Row(Index) Is Integer AndAlso Row(Index) = PropDoesNotExist Then Return String.Empty
       If Row(Index) Is Nothing Then Return String.Empty
       Return CStr(Row(Index))
@@ -352,7 +352,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function GetRowValueArray(ByVal Row As Object, ByVal Index As Integer) As Object
       If Row Is Nothing Then Return String.Empty
-      If Row.Length < Index Then Return String.Empty
+      If Row.Length <= Index Then Return String.Empty
       If TypeOf Row(Index) Is Integer AndAlso Row(Index) = PropDoesNotExist Then GoTo LnoData
       If Row(Index) Is Nothing Then GoTo LnoData
       Return Row(Index)

@@ -12,8 +12,9 @@ Partial Class PrideTor
     ''' Returns Nothing when the subkey or the value is missing.
     ''' </summary>
     Friend Shared Function GetValue(ByVal Key As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal Name As String) As Object
-      Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-      Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+      Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+        Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+      End Using
     End Function
 
     ''' <summary>
@@ -21,8 +22,9 @@ Partial Class PrideTor
     ''' through CType.
     ''' </summary>
     Friend Shared Function GetValueString(ByVal Key As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal Name As String) As String
-      Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-      Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+      Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+        Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+      End Using
     End Function
 
     ''' <summary>
@@ -30,20 +32,22 @@ Partial Class PrideTor
     ''' of Value: a String becomes REG_SZ and an Integer becomes REG_DWORD.
     ''' </summary>
     Friend Shared Sub SetValue(ByVal Key As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal Name As String, ByVal Value As Object)
-      Dim k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
-      If k Is Nothing = False Then
-        k.SetValue(Name, Value)
-      End If
+      Using k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
+        If k Is Nothing = False Then
+          k.SetValue(Name, Value)
+        End If
+      End Using
     End Sub
 
     ''' <summary>
     ''' Deleting a value that does not exist throws ArgumentException. A missing subkey is ignored.
     ''' </summary>
     Friend Shared Sub DeleteValue(ByVal Key As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal Name As String)
-      Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
-      If k Is Nothing = False Then
-        k.DeleteValue(Name)
-      End If
+      Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
+        If k Is Nothing = False Then
+          k.DeleteValue(Name)
+        End If
+      End Using
     End Sub
 
 #Region " CurrentUser Registry Keys "
@@ -56,27 +60,31 @@ Partial Class PrideTor
       Friend Shared ReadOnly Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
 
       Friend Shared Function GetValue(ByVal SubKey As String, ByVal Name As String) As Object
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-        Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+        End Using
       End Function
 
       Friend Shared Function GetValueString(ByVal SubKey As String, ByVal Name As String) As String
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-        Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+        End Using
       End Function
 
       Friend Shared Sub SetValue(ByVal SubKey As String, ByVal Name As String, ByVal Value As Object)
-        Dim k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
-        If k Is Nothing = False Then
-          k.SetValue(Name, Value)
-        End If
+        Using k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
+          If k Is Nothing = False Then
+            k.SetValue(Name, Value)
+          End If
+        End Using
       End Sub
 
       Friend Shared Sub DeleteValue(ByVal SubKey As String, ByVal Name As String)
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
-        If k Is Nothing = False Then
-          k.DeleteValue(Name)
-        End If
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
+          If k Is Nothing = False Then
+            k.DeleteValue(Name)
+          End If
+        End Using
       End Sub
 
       ''' <summary>
@@ -90,27 +98,31 @@ Partial Class PrideTor
         Friend Shared SubKey As String = "Software\PrideTor\" & ThisApp.DisplayName & "\"
 
         Friend Shared Function GetValue(ByVal Name As String) As Object
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          End Using
         End Function
 
         Friend Shared Function GetValueString(ByVal Name As String) As String
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          End Using
         End Function
 
         Friend Shared Sub SetValue(ByVal Name As String, ByVal Value As Object)
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.CreateSubKey(SubKey)
-          If k Is Nothing = False Then
-            k.SetValue(Name, Value)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.CreateSubKey(SubKey)
+            If k Is Nothing = False Then
+              k.SetValue(Name, Value)
+            End If
+          End Using
         End Sub
 
         Friend Shared Sub DeleteValue(ByVal Name As String)
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey, True)
-          If k Is Nothing = False Then
-            k.DeleteValue(Name)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey, True)
+            If k Is Nothing = False Then
+              k.DeleteValue(Name)
+            End If
+          End Using
         End Sub
 
       End Class
@@ -120,27 +132,31 @@ Partial Class PrideTor
         Friend Shared SubKey As String = "Software\PrideTor\" & ThisApp.DisplayName & "\Settings\"
 
         Friend Shared Function GetValue(ByVal Name As String) As Object
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          End Using
         End Function
 
         Friend Shared Function GetValueString(ByVal Name As String) As String
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          End Using
         End Function
 
         Friend Shared Sub SetValue(ByVal Name As String, ByVal Value As Object)
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.CreateSubKey(SubKey)
-          If k Is Nothing = False Then
-            k.SetValue(Name, Value)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.CreateSubKey(SubKey)
+            If k Is Nothing = False Then
+              k.SetValue(Name, Value)
+            End If
+          End Using
         End Sub
 
         Friend Shared Sub DeleteValue(ByVal Name As String)
-          Dim k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey, True)
-          If k Is Nothing = False Then
-            k.DeleteValue(Name)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = CurrentUser.Key.OpenSubKey(SubKey, True)
+            If k Is Nothing = False Then
+              k.DeleteValue(Name)
+            End If
+          End Using
         End Sub
 
       End Class
@@ -160,27 +176,31 @@ Partial Class PrideTor
       Friend Shared ReadOnly Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine
 
       Friend Shared Function GetValue(ByVal SubKey As String, ByVal Name As String) As Object
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-        Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+        End Using
       End Function
 
       Friend Shared Function GetValueString(ByVal SubKey As String, ByVal Name As String) As String
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
-        Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey)
+          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+        End Using
       End Function
 
       Friend Shared Sub SetValue(ByVal SubKey As String, ByVal Name As String, ByVal Value As Object)
-        Dim k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
-        If k Is Nothing = False Then
-          k.SetValue(Name, Value)
-        End If
+        Using k As Microsoft.Win32.RegistryKey = Key.CreateSubKey(SubKey)
+          If k Is Nothing = False Then
+            k.SetValue(Name, Value)
+          End If
+        End Using
       End Sub
 
       Friend Shared Sub DeleteValue(ByVal SubKey As String, ByVal Name As String)
-        Dim k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
-        If k Is Nothing = False Then
-          k.DeleteValue(Name)
-        End If
+        Using k As Microsoft.Win32.RegistryKey = Key.OpenSubKey(SubKey, True)
+          If k Is Nothing = False Then
+            k.DeleteValue(Name)
+          End If
+        End Using
       End Sub
 
       Friend Class AppRoot
@@ -188,27 +208,31 @@ Partial Class PrideTor
         Friend Shared SubKey As String = "Software\PrideTor\" & ThisApp.DisplayName & "\"
 
         Friend Shared Function GetValue(ByVal Name As String) As Object
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          End Using
         End Function
 
         Friend Shared Function GetValueString(ByVal Name As String) As String
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          End Using
         End Function
 
         Friend Shared Sub SetValue(ByVal Name As String, ByVal Value As Object)
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.CreateSubKey(SubKey)
-          If k Is Nothing = False Then
-            k.SetValue(Name, Value)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.CreateSubKey(SubKey)
+            If k Is Nothing = False Then
+              k.SetValue(Name, Value)
+            End If
+          End Using
         End Sub
 
         Friend Shared Sub DeleteValue(ByVal Name As String)
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey, True)
-          If k Is Nothing = False Then
-            k.DeleteValue(Name)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey, True)
+            If k Is Nothing = False Then
+              k.DeleteValue(Name)
+            End If
+          End Using
         End Sub
 
       End Class
@@ -221,27 +245,31 @@ Partial Class PrideTor
         Friend Shared SubKey As String = "Software\PrideTor\" & ThisApp.DisplayName & "\Settings\"
 
         Friend Shared Function GetValue(ByVal Name As String) As Object
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, Nothing, k.GetValue(Name, Nothing))
+          End Using
         End Function
 
         Friend Shared Function GetValueString(ByVal Name As String) As String
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
-          Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey)
+            Return If(k Is Nothing, "", CType(k.GetValue(Name, String.Empty), String))
+          End Using
         End Function
 
         Friend Shared Sub SetValue(ByVal Name As String, ByVal Value As Object)
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.CreateSubKey(SubKey)
-          If k Is Nothing = False Then
-            k.SetValue(Name, Value)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.CreateSubKey(SubKey)
+            If k Is Nothing = False Then
+              k.SetValue(Name, Value)
+            End If
+          End Using
         End Sub
 
         Friend Shared Sub DeleteValue(ByVal Name As String)
-          Dim k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey, True)
-          If k Is Nothing = False Then
-            k.DeleteValue(Name)
-          End If
+          Using k As Microsoft.Win32.RegistryKey = LocaleMachine.Key.OpenSubKey(SubKey, True)
+            If k Is Nothing = False Then
+              k.DeleteValue(Name)
+            End If
+          End Using
         End Sub
 
       End Class

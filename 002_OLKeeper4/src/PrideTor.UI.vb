@@ -88,23 +88,23 @@ Partial Class PrideTor
           sLoc = sData.Split(CChar(","))
           ' Any other field count is ignored, and the form keeps its designer position.
           If sLoc.Length = 5 Then
-            ' Get current Screen
-            HWScreen = Screen.FromControl(_Form)
-            Bounds = HWScreen.WorkingArea
             ' FormKopf wird auf Bildschirm ausserhalb zurückgestellt
             nLeft = CInt(sLoc(1))
             nTop = CInt(sLoc(2))
             nWidth = CInt(sLoc(3))
             nHeight = CInt(sLoc(4))
-            ' Clamped to the size of the current screen's working area. For example, left 1500
-            ' with width 600 on a 1920-wide area becomes 1320.
-            If nLeft < 0 Then nLeft = 0
-            If (nLeft + nWidth) > Bounds.Width Then
-              nLeft = Bounds.Width - nWidth
+            ' Get the Screen of the saved bounds
+            HWScreen = Screen.FromRectangle(New Rectangle(nLeft, nTop, nWidth, nHeight))
+            Bounds = HWScreen.WorkingArea
+            ' Clamped to that screen's working area. For example, left 1500 with width 600 on an
+            ' area from 0 to 1920 becomes 1320.
+            If nLeft < Bounds.Left Then nLeft = Bounds.Left
+            If (nLeft + nWidth) > Bounds.Right Then
+              nLeft = Bounds.Right - nWidth
             End If
-            If nTop < 0 Then nTop = 0
-            If (nTop + nHeight) > Bounds.Height Then
-              nTop = Bounds.Height - nHeight
+            If nTop < Bounds.Top Then nTop = Bounds.Top
+            If (nTop + nHeight) > Bounds.Bottom Then
+              nTop = Bounds.Bottom - nHeight
             End If
             _LastLeft = nLeft
             _LastTop = nTop
@@ -116,8 +116,8 @@ Partial Class PrideTor
             _Form.Left = _LastLeft
             _Form.Top = _LastTop
             ' Keeps ResizeEnd from recording the bounds caused by this WindowState change. The
-            ' next SizeChanged clears it.
-            _IgnoreState = True
+            ' next SizeChanged clears it, so it is set only when the state changes.
+            _IgnoreState = _Form.WindowState <> CType(_WinState, FormWindowState)
             _Form.WindowState = CType(_WinState, FormWindowState)
           End If
         Else

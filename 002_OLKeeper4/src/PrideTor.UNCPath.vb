@@ -27,19 +27,23 @@ Friend Class UNCPath
     Dim iBufferSize As Integer = 2000
     Dim ptrBuffer As System.IntPtr = Marshal.AllocHGlobal(iBufferSize)
 
-    ' WNetGetUniversalName API retrieves a drive-based or UNC path 
-    Dim nRet As Integer = UNCPath.WNetGetUniversalName(Path, &H2, ptrBuffer, iBufferSize)
-    'If the function call succeeds, the return value is zero.
-    If nRet = 0 Then
-      Dim objUNCPath As New UNCPathStruct
-      Marshal.PtrToStructure(ptrBuffer, objUNCPath)
-      Directory.QualifyPath(objUNCPath.UniversalName)
-      Return objUNCPath.UniversalName
-    Else
-      Dim s As String = Path
-      Directory.QualifyPath(s)
-      Return s
-    End If
+    Try
+      ' WNetGetUniversalName API retrieves a drive-based or UNC path 
+      Dim nRet As Integer = UNCPath.WNetGetUniversalName(Path, &H2, ptrBuffer, iBufferSize)
+      'If the function call succeeds, the return value is zero.
+      If nRet = 0 Then
+        Dim objUNCPath As New UNCPathStruct
+        Marshal.PtrToStructure(ptrBuffer, objUNCPath)
+        Directory.QualifyPath(objUNCPath.UniversalName)
+        Return objUNCPath.UniversalName
+      Else
+        Dim s As String = Path
+        Directory.QualifyPath(s)
+        Return s
+      End If
+    Finally
+      Marshal.FreeHGlobal(ptrBuffer)
+    End Try
   End Function
 
 End Class

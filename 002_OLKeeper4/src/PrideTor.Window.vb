@@ -553,7 +553,7 @@ Partial Class PrideTor
         hWnd = HWND_BROADCAST
       End If
       sText = "AddSigToReplyNote" & Chr(0)
-      Return SendMessageByRefStringA(hWnd, W_SETTINGCHANGE, 0, sText)
+      Return SendMessageByStringA(hWnd, W_SETTINGCHANGE, 0, sText)
     End Function
 
 #End Region

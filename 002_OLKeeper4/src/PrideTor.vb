@@ -16,8 +16,9 @@ Partial Friend Class PrideTor
 
     ''' <summary>
     ''' Builds a dotted version string from the assembly version. IncludeRevision False gives only
-    ''' Major.Minor, and IncludeBuild False drops the last part. Returns "" if the version cannot be
-    ''' read.
+    ''' Major.Minor, and IncludeBuild False gives Major.Minor.Build. The full form puts the revision
+    ''' before the build, as the licence's stored versions have it. Returns "" if the version cannot
+    ''' be read.
     ''' </summary>
     Friend Shared Function GetVersion(Optional ByVal IncludeRevision As Boolean = True, Optional ByVal IncludeBuild As Boolean = True) As String
       Dim V As Version
@@ -28,7 +29,7 @@ Partial Friend Class PrideTor
           If IncludeBuild Then
             sRes = String.Format("{0}.{1}.{2}.{3}", V.Major, V.Minor, V.Revision, V.Build)
           Else
-            sRes = String.Format("{0}.{1}.{2}", V.Major, V.Minor, V.Revision)
+            sRes = String.Format("{0}.{1}.{2}", V.Major, V.Minor, V.Build)
           End If
         Else
           sRes = String.Format("{0}.{1}", V.Major, V.Minor)
@@ -185,7 +186,7 @@ Partial Friend Class PrideTor
     ''' Nothing and "" both give String.Empty. Other values go through ToString.
     ''' </summary>
     Friend Shared Function GetStringValue(ByVal str As Object) As String
-      If str Is Nothing OrElse String.IsNullOrEmpty(CType(str, String)) Then
+      If str Is Nothing OrElse String.IsNullOrEmpty(str.ToString()) Then
         Return String.Empty
       End If
       If TypeOf (str) Is String Then
@@ -417,13 +418,12 @@ Partial Friend Class PrideTor
   Friend Class Excel
     ''' <summary>
     ''' Prepares one CSV field. A field that contains the delimiter, CR, LF, a double quote or an
-    ''' apostrophe is wrapped in double quotes, and CRLF is reduced to LF. An empty string is
-    ''' returned as is.
+    ''' apostrophe is wrapped in double quotes, its double quotes are doubled, and CRLF is reduced
+    ''' to LF. An empty string is returned as is.
     ''' </summary>
     Friend Shared Function ValidateCsv(ByVal csv As String, ByVal delim As String) As String
       Const qq As String = """"
       Const qqqq As String = qq & qq
-      Const qqqqqq As String = qqqq & qq
       ' Always True, so each comparison below only tests whether the character occurs.
       Const quote As Boolean = True
 
@@ -434,18 +434,8 @@ Partial Friend Class PrideTor
           End If
           ' Der String enthält mindestens ein spezielles CSV-Sonderzeichen (Delimiter, CR(LF) oder Quote),
           ' also den String am Anfang und am Ende mit Quotes umklammern
-          csv = qq & csv & qq
-          ' Vorhandene Quotes mit Doppel-Quotes escapen: Alle Quotes werden ja verdoppelt enthalten sein
-          ' (Am Anfang und am Ende)
-          If csv.StartsWith(qqqq) Then
-            ' A quote that was the first character now sits next to the wrapping quote and becomes
-            ' three quotes. Example: the input "x becomes """x".
-            csv = qqqqqq & csv.Substring(2)
-          End If
-          ' The same applies to a quote that was the last character.
-          If csv.EndsWith(qqqq) Then
-            csv = csv.Substring(0, csv.Length - 2) & qqqqqq
-          End If
+          ' Vorhandene Quotes mit Doppel-Quotes escapen. Example: the input "x becomes """x".
+          csv = qq & csv.Replace(qq, qqqq) & qq
         End If
       End If
       Return csv
@@ -629,6 +619,8 @@ Partial Friend Class PrideTor
           End If
         Catch ex As Exception
           e = ex
+        Finally
+          oPrcsOL1.Dispose()
         End Try
       Next
       Return False
@@ -1022,6 +1014,7 @@ Partial Friend Class PrideTor
       End Get
       Set(ByVal value As String)
         pFileInfo = New System.IO.FileInfo(value)
+        ResetRights()
         InitializeRights()
       End Set
     End Property

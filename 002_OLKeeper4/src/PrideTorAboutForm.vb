@@ -78,8 +78,8 @@ Partial Friend Class PrideTorAboutForm
     Private Function GetEula() As String
 
         Try
-            ' The German license text is always loaded, whatever the language offset.
-            Return My.Resources.eula_de
+            ' The license text follows the language offset.
+            Return If(PrideTor.Language.Offset = 0, My.Resources.eula_de, My.Resources.eula_en)
         Catch ex As Exception
             PrideTor.Log.WriteErr(Err)
         End Try

@@ -122,7 +122,7 @@ Friend Class PrideTorMenu
 
 		Friend ReadOnly Property IsInspector() As Boolean
 			Get
-				Return TypeOf Me.m_ParentPtr Is Outlook.Inspector
+				Return TypeOf Me.m_ParentPtr.MsWindow Is Outlook.Inspector
 			End Get
 		End Property
 
@@ -160,6 +160,7 @@ Friend Class PrideTorMenu
 				Dim Controls As Collection = ThisApp.Menu.GetControls(Me)
 				For Each hCtrl As IControl In Controls
 					hCtrl.Create(Bar)
+					Me._Controls.Add(hCtrl)
 				Next
 			Catch
 				Log.WriteErr(Err)

@@ -105,11 +105,12 @@ Friend Class PrideTorOutlook
                 PrideTor.Outlook.UnloadingAddin = True
                 ThisApp.Application.Release()
 
+            Catch
+                PrideTor.Log.WriteErr(Err)
+            Finally
                 '=== Logoff from Simple Mapi
                 PrideTor.Dimdo.LogOff(True)
 
-            Catch
-            Finally
                 ' The host references are cleared even when Release fails. The forced collection
                 ' then lets the COM wrappers be freed so Outlook can shut down.
                 PrideTor.Outlook.MsSession = Nothing
