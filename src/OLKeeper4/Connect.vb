@@ -1,11 +1,7 @@
 Imports Extensibility
-Imports System.Runtime.InteropServices
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports Microsoft.Office.Core
-Imports OlkEvts = OlkEvents
 
-
-#Region "Class Connect  "
 
 #Region " Class Connect "
 
@@ -150,7 +146,6 @@ Public Class Connect
 
 
         Catch ex As Exception
-            ' !!! Log
             PrideTor.Log.WriteErr(Err)
             MsgBox(Err.Description, MsgBoxStyle.Information, Nothing)
             Return ""
@@ -173,7 +168,6 @@ Public Class Connect
             ThisApp.Menu.ButtonClick(Control, Cancel)
 
         Catch ex As Exception
-            ' !!! Log
             PrideTor.Log.WriteErr(Err)
             MsgBox(Err.Description, MsgBoxStyle.Information, Nothing)
         End Try
@@ -194,7 +188,6 @@ Public Class Connect
             ThisApp.Menu.ButtonClick(Control, Nothing)
 
         Catch ex As Exception
-            ' !!! Log
             PrideTor.Log.WriteErr(Err)
             MsgBox(Err.Description, MsgBoxStyle.Information, Nothing)
         End Try
@@ -300,7 +293,5 @@ Public Class Connect
 
 
 End Class
-
-#End Region
 
 #End Region

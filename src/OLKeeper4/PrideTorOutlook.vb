@@ -1,8 +1,5 @@
 Option Explicit On
 
-Imports System.Runtime.InteropServices
-Imports VB = Microsoft.VisualBasic
-
 Imports MsOutlook = Microsoft.Office.Interop.Outlook
 Imports Office = Microsoft.Office.Core
 
@@ -362,11 +359,6 @@ Friend Class PrideTorOutlook
             End Try
         End Sub
 
-        Private Shared m_Key As Integer
-        Private Shared Function GetNextKey() As String
-            m_Key += 1
-            Return m_Key.ToString
-        End Function
     End Class
 #End Region
 
@@ -640,13 +632,13 @@ Friend Class PrideTorOutlook
 
                 ' Release may already have cleared the host reference, so it is checked before
                 ' use.
-                Dim olk As MsOutlook.Application = PrideTor.Outlook.MsOutlook
-                If olk IsNot Nothing Then
-                    Dim olkX As MsOutlook.Explorers = olk.Explorers
+                Dim oOutlook As MsOutlook.Application = PrideTor.Outlook.MsOutlook
+                If oOutlook IsNot Nothing Then
+                    Dim oExplorers As MsOutlook.Explorers = oOutlook.Explorers
 
                     ' When the last explorer closes, the add-in releases itself with the default
                     ' host-shutdown mode instead of waiting for a disconnect.
-                    If olkX IsNot Nothing AndAlso olkX.Count = 0 Then
+                    If oExplorers IsNot Nothing AndAlso oExplorers.Count = 0 Then
                         Application.Release()
                     End If
                 End If
@@ -685,8 +677,8 @@ Friend Class PrideTorOutlook
         '==========================================================
         Private Sub CreateCommandBar()
             m_CommandBar = New PrideTorMenu.Commandbar(Me)
-            Dim SubjBar As Office.CommandBar = m_CommandBar.CreateBar
-            If SubjBar IsNot Nothing Then
+            Dim Bar As Office.CommandBar = m_CommandBar.CreateBar
+            If Bar IsNot Nothing Then
                 ' m_BarCreated is set only when CreateBar returned a bar, so Activate retries the
                 ' creation until it succeeds.
                 m_BarCreated = True

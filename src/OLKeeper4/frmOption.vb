@@ -1,5 +1,4 @@
 Imports OLKeeper4.PrideTor.ControlsTT
-Imports OLKeeper4.PrideTor.Language
 
 ''' <summary>
 ''' A modal options dialog. The caller reads OKClicked to learn whether the settings were saved.
@@ -135,15 +134,15 @@ Friend Class frmOption
     End Property
 
     Public Function GetResource(ByVal Tag As Integer) As String Implements PrideTor.IControlResource.GetResource
-        Dim Offset As Integer = 0, Result As String = ""
+        Dim Id As Integer = 0, Result As String = ""
 
         ' A Tag of 0 skips the lookup, and ids without a case return an empty string too.
         If Tag Then
             ' The case list covers German ids 2000 to 2009 and English ids 12000 to 12009, so the
             ' language offset must be 0 or 10000; for example, tag 2007 plus 10000 gives 12007,
             ' "Minimize window".
-            Offset = Tag + PrideTor.Language.Offset
-            Select Case Offset
+            Id = Tag + PrideTor.Language.Offset
+            Select Case Id
                 Case 2000 : Result = "&OK"
                 Case 2001 : Result = "Abbrechen"
                 Case 2002 : Result = " PrideTor OLKeeper - Optionen"

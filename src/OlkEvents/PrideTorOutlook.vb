@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 Partial Class PrideTorOutlook
     ''' <summary>
     ''' Keys start at "1" and are never reused, so a new window cannot take a closed window's
