@@ -42,15 +42,15 @@ Partial Class PrideTor
     'c1FlexGridClassic
     Private Shared Sub LabelControl(ByVal F As IControlResource, ByVal Controls As Control.ControlCollection)
       Dim c As Control
-      Dim sOld As String
+      Dim sText As String
       ' Same rules as LabelControls, applied recursively to nested containers.
       Try
 
         For Each c In Controls
           If TypeName(c) <> "C1FlexGridClassic" Then
-            sOld = F.GetResource(GetTagValue(CStr(c.Tag)))
+            sText = F.GetResource(GetTagValue(CStr(c.Tag)))
 
-            If sOld.Length Then c.Text = sOld
+            If sText.Length Then c.Text = sText
 
             If c.Controls.Count Then
               LabelControl(F, c.Controls)

@@ -120,16 +120,15 @@ Friend Class File
       If Exists Then
         Try
           If (Timeout > 0) Then
-            Dim success As Boolean = True
+            Dim Retry As Boolean = True
             Dim start As System.DateTime = Now
             Dim elapsed As TimeSpan = Nothing
             ' Only IOException is retried, for example a sharing violation, until Timeout ms have
-            ' passed. Other exceptions are rethrown at once. The loop ends when success becomes
-            ' False, which happens once the open worked.
+            ' passed. Other exceptions are rethrown at once. The loop ends once the open worked.
             Do
               Try
                 fs = _Info.OpenRead
-                success = False
+                Retry = False
               Catch ex As Exception
                 elapsed = Now - start
                 If elapsed.TotalMilliseconds >= Timeout _
@@ -137,7 +136,7 @@ Friend Class File
                   Throw ex
                 End If
               End Try
-            Loop Until success = False
+            Loop Until Retry = False
           Else
             fs = _Info.OpenRead
           End If
@@ -172,7 +171,7 @@ Friend Class File
       Try
         _Directory.Create()
         If (Timeout > 0) Then
-          Dim success As Boolean = True
+          Dim Retry As Boolean = True
           Dim start As System.DateTime = Now
           Dim elapsed As TimeSpan = Nothing
           ' Same retry rule as in Read.
@@ -184,7 +183,7 @@ Friend Class File
                 fs = New FileStream(_Info.FullName, FileMode.OpenOrCreate, FileAccess.ReadWrite)
                 fs.SetLength(0)
               End If
-              success = False
+              Retry = False
             Catch ex As Exception
               elapsed = Now - start
               If elapsed.TotalMilliseconds >= Timeout _
@@ -192,7 +191,7 @@ Friend Class File
                 Throw ex
               End If
             End Try
-          Loop Until success = False
+          Loop Until Retry = False
         Else
           If Append Then
             fs = New FileStream(_Info.FullName, FileMode.Append, FileAccess.Write)

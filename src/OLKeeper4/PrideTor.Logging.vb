@@ -23,7 +23,7 @@ Partial Class PrideTor
     Friend Shared Sub Show()
       Try
         If FileExists Then
-          Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(Fullname)
+          System.Diagnostics.Process.Start(Fullname)
         End If
       Catch ex As Exception
       End Try
@@ -125,15 +125,13 @@ Partial Class PrideTor
 
     Friend Shared ReadOnly Property FileName() As String
       Get
-        Dim s As String = _FileName
-        Return s
+        Return _FileName
       End Get
     End Property
 
     Friend Shared ReadOnly Property Path() As String
       Get
-        Dim s As String = _Path
-        Return s
+        Return _Path
       End Get
     End Property
 
@@ -193,26 +191,26 @@ Partial Class PrideTor
       Dim AppInfo As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
       Dim LogMsg As String
       Dim InInit As Boolean
-      Dim InentString As Byte
+      Dim Indent As Byte
       Dim ExStack As String
       LogMsg = "[" & Now.ToString & "]" & vbNewLine
       Dim oStack As New Stack
       '
       InInit = True
-      InentString = 0
+      Indent = 0
       ExStack = ""
       Do Until Ex Is Nothing
         oStack.Push(Ex)
         Ex = Ex.InnerException
       Loop
 
-      InentString = InentString + 1
+      Indent = Indent + 1
       For Each Ex In oStack
         If InInit = True Then
           AppInfo = New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(Ex.TargetSite.Module.Assembly)
-          ExStack &= StrDup(InentString, " ") & "app: " & AppInfo.AssemblyName & " (" & AppInfo.Version.ToString & ")" & vbNewLine
-          ExStack &= StrDup(InentString, " ") & "msg: " & Ex.Message & vbNewLine
-          ExStack &= StrDup(InentString, " ") & "err: " & ErrObj.Number & " (&h" & Hex(ErrObj.Number) & ")" & vbNewLine
+          ExStack &= StrDup(Indent, " ") & "app: " & AppInfo.AssemblyName & " (" & AppInfo.Version.ToString & ")" & vbNewLine
+          ExStack &= StrDup(Indent, " ") & "msg: " & Ex.Message & vbNewLine
+          ExStack &= StrDup(Indent, " ") & "err: " & ErrObj.Number & " (&h" & Hex(ErrObj.Number) & ")" & vbNewLine
           InInit = False
         End If
         ExStack &= Ex.StackTrace & vbNewLine

@@ -13,7 +13,7 @@ Partial Class PrideTor
     Friend Shared Function OpenFile(ByVal Fd As OpenFileDialog, Optional ByVal InitFullName As String = "", Optional ByVal ReturnUncPath As Boolean = True) As PrideTor.File
       ' Preselects the folder and name of InitFullName. With ReturnUncPath, a mapped drive path
       ' becomes its UNC form. Returns Nothing when the dialog is cancelled.
-      Dim ofi As String = ""
+      Dim sFullName As String = ""
       Dim oFile As PrideTor.File = Nothing
 
       If InitFullName.Length > 0 Then
@@ -24,13 +24,13 @@ Partial Class PrideTor
       End If
 
       If Fd.ShowDialog = DialogResult.OK Then
-        ofi = Fd.FileName
+        sFullName = Fd.FileName
         If ReturnUncPath Then
-          oFile = New PrideTor.File(ofi)
-          ofi = PrideTor.UNCPath.GetUncPath(oFile.Directory.FullName)
-          ofi &= oFile.Name
+          oFile = New PrideTor.File(sFullName)
+          sFullName = PrideTor.UNCPath.GetUncPath(oFile.Directory.FullName)
+          sFullName &= oFile.Name
         End If
-        oFile = New PrideTor.File(ofi)
+        oFile = New PrideTor.File(sFullName)
       End If
 
       Return oFile
@@ -146,7 +146,7 @@ Partial Class PrideTor
       End If
     End Sub
 
-    Private Sub _For_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles _Form.FormClosed
+    Private Sub _Form_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles _Form.FormClosed
       ' SaveFormular has already run in FormClosing when this clears the reference.
       _Form = Nothing
     End Sub

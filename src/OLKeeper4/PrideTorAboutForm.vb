@@ -127,44 +127,44 @@ Partial Friend Class PrideTorAboutForm
     ' ---------------------------------------------------
     Public Function GetResource(ByVal Tag As Integer) As String Implements PrideTor.IControlResource.GetResource
 
-        Dim MyTag As Integer = 0
-        Dim MyToolTipp As String = ""
+        Dim Id As Integer = 0
+        Dim Result As String = ""
 
         ' Tag 0 means the control has no text, and an empty string is returned.
         If Not Tag = 0 Then
 
             ' Offset addieren DE / US
-            MyTag = Tag + PrideTor.Language.Offset
+            Id = Tag + PrideTor.Language.Offset
 
 
             ' The offset selects the language block. For example, tag 2001 with an offset of
             ' 10000 gives 12001, "Software License Terms". Any sum without a case returns an
             ' empty string.
-            Select Case MyTag
+            Select Case Id
 
                 Case 2000
-                    MyToolTipp = " Info zu {0}"
+                    Result = " Info zu {0}"
                 Case 2001
-                    MyToolTipp = "Software-Lizenzbestimmungen"
+                    Result = "Software-Lizenzbestimmungen"
                 Case 2002
-                    MyToolTipp = "&OK"
+                    Result = "&OK"
                 Case 2003
-                    MyToolTipp = "Achtung: Dieses Computerprogramm ist durch Urheberrechtsgesetze und internationale Verträge geschützt. Unerlaubte Vervielfältigung dieses Programms oder von Programmteilen wird zivil- und strafrechtlich bis zur gesetzlichen Höchstgrenze verfolgt."
+                    Result = "Achtung: Dieses Computerprogramm ist durch Urheberrechtsgesetze und internationale Verträge geschützt. Unerlaubte Vervielfältigung dieses Programms oder von Programmteilen wird zivil- und strafrechtlich bis zur gesetzlichen Höchstgrenze verfolgt."
 
                 Case 12000
-                    MyToolTipp = " About {0}"
+                    Result = " About {0}"
                 Case 12001
-                    MyToolTipp = "Software License Terms"
+                    Result = "Software License Terms"
                 Case 12002
-                    MyToolTipp = "&OK"
+                    Result = "&OK"
                 Case 12003
-                    MyToolTipp = "Warning: This computer program is protected by copyright law and international treaties. Unauthorized reproduction or distribution of this program, or any portion of it, may result in severe civil and criminal penalties, and will be prosecuted to the maximum extent possible under the law."
+                    Result = "Warning: This computer program is protected by copyright law and international treaties. Unauthorized reproduction or distribution of this program, or any portion of it, may result in severe civil and criminal penalties, and will be prosecuted to the maximum extent possible under the law."
 
             End Select
 
         End If
 
-        Return MyToolTipp
+        Return Result
 
     End Function
 

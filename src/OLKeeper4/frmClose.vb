@@ -75,29 +75,29 @@ Friend Class frmClose
     End Property
 
     Public Function GetResource(ByVal Tag As Integer) As String Implements PrideTor.IControlResource.GetResource
-        Dim Sprache As Integer
-        Dim Meldung As String = ""
+        Dim Id As Integer
+        Dim Result As String = ""
 
         ' A tag of 0 always yields an empty string.
         If Tag <> 0 Then
             ' Tag plus the language offset selects the text. Ids 2000 to 2004 give German and
             ' 12000 to 12004 give English, so an offset of 10000 turns 2003 into 12003,
             ' "&Minimize". Any other sum returns an empty string.
-            Sprache = Tag + PrideTor.Language.Offset
-            Select Case Sprache
-                Case 2000 : Meldung = "&Abbrechen"
-                Case 2001 : Meldung = "&Beenden"
-                Case 2002 : Meldung = " PrideTor OLKeeper"
-                Case 2003 : Meldung = "&Minimieren"
-                Case 2004 : Meldung = "Möchten Sie Outlook beenden?"
-                Case 12000 : Meldung = "&Cancel"
-                Case 12001 : Meldung = "C&lose"
-                Case 12002 : Meldung = " PrideTor OLKeeper"
-                Case 12003 : Meldung = "&Minimize"
-                Case 12004 : Meldung = "Do you want to close Outlook?"
+            Id = Tag + PrideTor.Language.Offset
+            Select Case Id
+                Case 2000 : Result = "&Abbrechen"
+                Case 2001 : Result = "&Beenden"
+                Case 2002 : Result = " PrideTor OLKeeper"
+                Case 2003 : Result = "&Minimieren"
+                Case 2004 : Result = "Möchten Sie Outlook beenden?"
+                Case 12000 : Result = "&Cancel"
+                Case 12001 : Result = "C&lose"
+                Case 12002 : Result = " PrideTor OLKeeper"
+                Case 12003 : Result = "&Minimize"
+                Case 12004 : Result = "Do you want to close Outlook?"
             End Select
         End If
-        Return Meldung
+        Return Result
 
     End Function
 
