@@ -20,15 +20,10 @@ Class CloseEvent
             m_Keeper = New OlkEvents.Application(PrideTor.Outlook.MsOutlook, Nothing, PrideTor.Language.LangId)
         End If
 
-        ' Five slots, 0 to 4; i rises before each store, so values fill in the listed order.
-        Dim arr(4) As Object
-        Dim i As Integer = -1
-        i += 1 : arr(i) = THISAPP.DisplayName
-        i += 1 : arr(i) = New CloseEventHandler()
-        i += 1 : arr(i) = PrideTorLicense.License.AppRunsAsVersionName
-        i += 1 : arr(i) = modPwd.GetP
-        i += 1 : arr(i) = THISAPP.Settings.DebugMode
-        m_Keeper.AddPrideTorCallback(arr)
+        ' Name, handler, licence version name, password and debug mode, in the order OlkEvents
+        ' reads them.
+        m_Keeper.AddPrideTorCallback(New Object() {ThisApp.DisplayName, New CloseEventHandler(),
+            PrideTorLicense.License.AppRunsAsVersionName, modPwd.GetP, ThisApp.Settings.DebugMode})
     End Sub
 
     Protected Overridable Overloads Sub Dispose(disposing As Boolean)
@@ -36,7 +31,7 @@ Class CloseEvent
             If disposing Then
                 Try
                     If m_Keeper IsNot Nothing Then
-                        m_Keeper.RemoveCallback(THISAPP.DisplayName)
+                        m_Keeper.RemoveCallback(ThisApp.DisplayName)
                     End If
                 Catch ex As Exception
                     WriteErr(Err)
@@ -80,9 +75,9 @@ Public Class CloseEventHandler
             ' Requests other than adClose or adStop fall back to prompting.
             Select Case CloseRequestedBy
                 Case OlkEvents.Application.CloseRequest.adClose
-                    res = THISAPP.Settings.CloseButton
+                    res = ThisApp.Settings.CloseButton
                 Case OlkEvents.Application.CloseRequest.adStop
-                    res = THISAPP.Settings.CrossButton
+                    res = ThisApp.Settings.CrossButton
                 Case Else
                     res = ThisApp.Settings.ClickResult.Prompt
             End Select

@@ -73,9 +73,6 @@ Partial Class PrideTor
     ''' </summary>
     Friend Function CreateSupportRequest(Optional ByVal LicenseInfo As String = "", Optional ByVal CustomerInfo As String = "", Optional ByVal ErrorDescription As String = "") As SupportMail
       Dim sSupport As String = ""
-      Dim sSubject As String = ""
-      Dim sMessage As String = ""
-      Dim sBody As String = ""
 
       Try
         _MsOutlookApp = Outlook.MsOutlook
@@ -184,7 +181,7 @@ Partial Class PrideTor
       If AttachLogFile AndAlso Log.FileExists Then
         olMailItem.Attachments.Add(Log.Fullname)
       End If
-      oItem = CType(Dimdo.CreateSafeObject(olMailItem), Object)
+      oItem = Dimdo.CreateSafeObject(olMailItem)
       oRecips = oItem.Recipients
 
       oRecip = oRecips.Add(ThisApp.SupportAddress)
@@ -453,13 +450,12 @@ Partial Class PrideTor
     ''' versions count as offline with IllegalMode. Errors give False.
     ''' </summary>
     Private Function UserOnline() As Boolean
-      Const PR_STORE_OFFLINE = &H664A000B    '1714552843
       Dim oStores As Redemption.RDOStores
       Dim oStore As Redemption.RDOStore
       Dim i As Integer
       Dim nCount As Integer
       Dim bIsOffline As Boolean = False
-      Dim sERVER As String = ""
+      Dim sExchangeVersion As String = ""
 
       Try
 
@@ -487,7 +483,7 @@ Partial Class PrideTor
         Next
 
         If _ExchangePresent Then
-          sERVER = GetExchangeVersion()
+          sExchangeVersion = GetExchangeVersion()
         End If
 
         With _rdSession.Stores.DefaultStore
@@ -517,7 +513,7 @@ Partial Class PrideTor
               bIsOffline = _MsOutlookNs.Offline
               If Not _ExchangePresent Then
                 _olConnectMode = OL2003ConnectionMode.Online
-              ElseIf _ExchangePresent AndAlso sERVER = "0.0.0.0" Then
+              ElseIf _ExchangePresent AndAlso sExchangeVersion = "0.0.0.0" Then
                 'Non-Exchange Profile
                 If bIsOffline Then
                   _olConnectMode = OL2003ConnectionMode.Offline

@@ -422,20 +422,18 @@ Partial Friend Class PrideTor
     ''' to LF. An empty string is returned as is.
     ''' </summary>
     Friend Shared Function ValidateCsv(ByVal csv As String, ByVal delim As String) As String
-      Const qq As String = """"
-      Const qqqq As String = qq & qq
-      ' Always True, so each comparison below only tests whether the character occurs.
-      Const quote As Boolean = True
+      Const Quote As String = """"
+      Const EscapedQuote As String = Quote & Quote
 
       If csv.Length > 0 Then
-        If quote = (csv.IndexOf(delim) > -1) OrElse quote = (csv.IndexOf(vbCr) > -1) OrElse quote = (csv.IndexOf(vbLf) > -1) OrElse quote = (csv.IndexOf(qq) > -1) OrElse quote = (csv.IndexOf("'") > -1) Then
+        If csv.IndexOf(delim) > -1 OrElse csv.IndexOf(vbCr) > -1 OrElse csv.IndexOf(vbLf) > -1 OrElse csv.IndexOf(Quote) > -1 OrElse csv.IndexOf("'") > -1 Then
           If csv.IndexOf(vbCrLf) > -1 Then
             csv = csv.Replace(vbCrLf, vbLf)
           End If
           ' Der String enthält mindestens ein spezielles CSV-Sonderzeichen (Delimiter, CR(LF) oder Quote),
           ' also den String am Anfang und am Ende mit Quotes umklammern
           ' Vorhandene Quotes mit Doppel-Quotes escapen. Example: the input "x becomes """x".
-          csv = qq & csv.Replace(qq, qqqq) & qq
+          csv = Quote & csv.Replace(Quote, EscapedQuote) & Quote
         End If
       End If
       Return csv
@@ -595,22 +593,21 @@ Partial Friend Class PrideTor
     ''' to other logged-on users are ignored.
     ''' </summary>
     Friend Shared Function IsOutlookRunning() As Boolean
-      Dim oPrcsOL() As System.Diagnostics.Process
-      Dim oPrcsOL1 As System.Diagnostics.Process
+      Dim oOutlookProcesses() As System.Diagnostics.Process
+      Dim oProcess As System.Diagnostics.Process
       Dim iSessIdCurrentUser As Integer
       Dim iSessIdProcess As Integer
       Dim sProcName As String
-      Dim e As Exception
 
-      oPrcsOL = System.Diagnostics.Process.GetProcessesByName("outlook")
+      oOutlookProcesses = System.Diagnostics.Process.GetProcessesByName("outlook")
       iSessIdCurrentUser = System.Diagnostics.Process.GetCurrentProcess.SessionId
 
-      For Each oPrcsOL1 In oPrcsOL
+      For Each oProcess In oOutlookProcesses
         Try
           ' MainModule throws for processes this one may not inspect. The Catch skips such entries
           ' and the loop continues.
-          sProcName = oPrcsOL1.MainModule.ModuleName
-          iSessIdProcess = oPrcsOL1.SessionId
+          sProcName = oProcess.MainModule.ModuleName
+          iSessIdProcess = oProcess.SessionId
 
           ' Prozess aus anderer Session kann vernachlässigt werden!
           If String.Compare(sProcName, "outlook.exe", True) = 0 AndAlso iSessIdProcess = iSessIdCurrentUser Then
@@ -618,9 +615,8 @@ Partial Friend Class PrideTor
             Return True
           End If
         Catch ex As Exception
-          e = ex
         Finally
-          oPrcsOL1.Dispose()
+          oProcess.Dispose()
         End Try
       Next
       Return False
@@ -1053,10 +1049,7 @@ Partial Friend Class PrideTor
       For Each info As Reflection.PropertyInfo In Me.GetType.GetProperties
 
         If (info.Name.StartsWith("Can") AndAlso info.CanRead) Then
-          Dim tmp As String = info.GetValue(Me, Nothing).ToString
-          Dim temp As Boolean
-
-          If [Boolean].TryParse(tmp, temp) AndAlso (temp = rightState) Then
+          If CBool(info.GetValue(Me, Nothing)) = rightState Then
             sb.Append(info.Name.Substring(3) & "; ")
           End If
         End If

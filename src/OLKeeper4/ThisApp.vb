@@ -93,12 +93,10 @@ Class ThisApp
 
     Friend Shared Function RibbonXml(ByVal RibbonID As String) As String
       Dim XmlString As String = ""
-      Dim IsExplorer As Boolean
       ' Only the explorer ribbon gets XML. Any other RibbonID gets an empty string, which adds
       ' no custom UI to that window.
       Select Case RibbonID.ToLower()
         Case "microsoft.outlook.explorer"
-          IsExplorer = False
         Case Else
           Return String.Empty
       End Select
@@ -253,15 +251,14 @@ Class ThisApp
           Dim Form As New PrideTorAboutForm
           Form.Display()
         Case "License"
-          Dim LicensenForm As New PrideTorLicenseForm
-          Dim SupportMail As PrideTor.Support.SupportMail = LicensenForm.DisplayLicenseManager()
+          Dim LicenseForm As New PrideTorLicenseForm
+          Dim SupportMail As PrideTor.Support.SupportMail = LicenseForm.DisplayLicenseManager()
           If SupportMail IsNot Nothing Then
             SupportMail.Display()
           End If
         Case "Support"
           Dim SupportRequest = New PrideTor.Support()
-          Dim SupportMail As PrideTor.Support.SupportMail = Nothing
-          SupportMail = SupportRequest.CreateSupportRequest(PrideTorLicense.License.GetLicenseInfo(), PrideTorLicense.License.GetCustomerInfo(), "")
+          Dim SupportMail As PrideTor.Support.SupportMail = SupportRequest.CreateSupportRequest(PrideTorLicense.License.GetLicenseInfo(), PrideTorLicense.License.GetCustomerInfo(), "")
           If SupportMail IsNot Nothing Then
             SupportMail.Display()
           End If
