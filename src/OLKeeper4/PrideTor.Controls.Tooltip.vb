@@ -8,16 +8,16 @@ Partial Class PrideTor
       Friend Caption As Integer = 0
       Friend CaptionParams() As String
       Friend ToolTip As Integer = 0
-      Friend Sub New(ByVal sCaption As Integer)
-        Caption = sCaption
+      Friend Sub New(ByVal iCaption As Integer)
+        Caption = iCaption
       End Sub
-      Friend Sub New(ByVal sCaption As Integer, ByVal sToolTip As Integer)
-        Caption = sCaption
-        ToolTip = sToolTip
+      Friend Sub New(ByVal iCaption As Integer, ByVal iToolTip As Integer)
+        Caption = iCaption
+        ToolTip = iToolTip
       End Sub
-      Friend Sub New(ByVal sCaption As Integer, ByVal sToolTip As Integer, ByVal ParamArray ar As String())
-        Caption = sCaption
-        ToolTip = sToolTip
+      Friend Sub New(ByVal iCaption As Integer, ByVal iToolTip As Integer, ByVal ParamArray ar As String())
+        Caption = iCaption
+        ToolTip = iToolTip
         CaptionParams = ar
       End Sub
     End Class
@@ -28,9 +28,9 @@ Partial Class PrideTor
     Friend Class GridColDescription
       Friend Caption() As Integer
       Friend ToolTip As Integer
-      Friend Sub New(ByVal sToolTip As Integer, ByVal ParamArray sCaption() As Integer)
-        Caption = sCaption
-        ToolTip = sToolTip
+      Friend Sub New(ByVal iToolTip As Integer, ByVal ParamArray iCaption() As Integer)
+        Caption = iCaption
+        ToolTip = iToolTip
       End Sub
     End Class
   End Class

@@ -1,6 +1,5 @@
 ''' <summary>
-''' Each test starts and ends on a machine without OLKeeper's settings, licence, registry values and
-''' error log.
+''' Each test starts and ends on a machine without OLKeeper's settings, licence and registry values.
 ''' </summary>
 Public MustInherit Class FreshMachine
   Implements IDisposable

@@ -18,7 +18,7 @@ Friend Class OutlookSession
     Return Application.OpenForms.Cast(Of Form).Select(Function(f) f.Tag).OfType(Of Ol.MailItem).LastOrDefault()
   End Function
 
-  ''' <summary>A fresh machine: no settings, licence, registry values or error log.</summary>
+  ''' <summary>A fresh machine: no settings, licence or registry values.</summary>
   Friend Shared Sub ClearMachine()
     If IO.Directory.Exists(CommonFolder) Then IO.Directory.Delete(CommonFolder, True)
     Using Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PrideTor\OLKeeper\Settings\")
@@ -26,8 +26,6 @@ Friend Class OutlookSession
         Key.DeleteValue(Name)
       Next
     End Using
-    Dim UserFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "PrideTor")
-    'If IO.Directory.Exists(UserFolder) Then IO.Directory.Delete(UserFolder, True)
   End Sub
 
   Friend Sub New(Optional ByVal Version As String = "16.0", Optional ByVal Language As Integer = 1031)
