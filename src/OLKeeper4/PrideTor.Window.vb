@@ -40,7 +40,7 @@ Partial Class PrideTor
     ''' <summary>
     ''' BM_CLICK makes a button behave as if it were clicked.
     ''' </summary>
-    Private Const B_CLICK As Integer = &HF5
+    Private Const BM_CLICK As Integer = &HF5
     Private Const GW_HWNDFIRST As Short = 0
     Private Const GW_HWNDLAST As Short = 1
     Private Const GW_HWNDNEXT As Short = 2
@@ -49,22 +49,22 @@ Partial Class PrideTor
     Private Const GW_CHILD As Short = 5
     Private Const GW_MAX As Short = 5
     Private Const GWL_HWNDPARENT As Short = (-8)
-    Private Const E_GETSEL As Integer = &HB0
-    Private Const E_REPLACESEL As Integer = &HC2
-    Private Const E_SETSEL As Integer = &HB1
-    Private Const E_GETMODIFY As Integer = &HB8
-    Private Const E_SETMODIFY As Integer = &HB9
-    Private Const W_GETTEXTLENGTH As Integer = &HE
-    Private Const W_GETTEXT As Integer = &HD
-    Private Const W_SETTEXT As Integer = &HC
-    Private Const W_WININICHANGE As Integer = &H1A
+    Private Const EM_GETSEL As Integer = &HB0
+    Private Const EM_REPLACESEL As Integer = &HC2
+    Private Const EM_SETSEL As Integer = &HB1
+    Private Const EM_GETMODIFY As Integer = &HB8
+    Private Const EM_SETMODIFY As Integer = &HB9
+    Private Const WM_GETTEXTLENGTH As Integer = &HE
+    Private Const WM_GETTEXT As Integer = &HD
+    Private Const WM_SETTEXT As Integer = &HC
+    Private Const WM_WININICHANGE As Integer = &H1A
     ''' <summary>
-    ''' Same value as W_WININICHANGE, because Windows uses one message id for both.
+    ''' Same value as WM_WININICHANGE, because Windows uses one message id for both.
     ''' </summary>
-    Private Const W_SETTINGCHANGE As Integer = &H1A
-    Private Const W_SETREDRAW As Integer = &HB
-    Private Const W_KEYDOWN As Integer = &H100
-    Private Const W_KEYUP As Integer = &H101
+    Private Const WM_SETTINGCHANGE As Integer = &H1A
+    Private Const WM_SETREDRAW As Integer = &HB
+    Private Const WM_KEYDOWN As Integer = &H100
+    Private Const WM_KEYUP As Integer = &H101
     Friend Const HWND_TOP As Short = 0
     Friend Const HWND_TOPMOST As Integer = (-1)
     Friend Const HWND_NOTOPMOST As Integer = (-2)
@@ -127,7 +127,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function ButtonClick(ByVal lHwnd As Integer) As Integer
       If IsWindowA(lHwnd) Then
-        Return SendMessageByLongA(lHwnd, B_CLICK, 0, 0)
+        Return SendMessageByLongA(lHwnd, BM_CLICK, 0, 0)
       End If
       Return 0
     End Function
@@ -138,7 +138,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function ButtonClickAsyn(ByVal lHwnd As Integer) As Integer
       If IsWindowA(lHwnd) Then
-        Return PostMessageByLong(lHwnd, B_CLICK, 0, 0)
+        Return PostMessageByLong(lHwnd, BM_CLICK, 0, 0)
       End If
       Return 0
     End Function
@@ -212,11 +212,11 @@ Partial Class PrideTor
       Dim lRet As Integer
       Dim sClsName As String
 
-      ' The buffer length reuses W_KEYDOWN, which is 256 characters, so longer names are cut to
+      ' The buffer length reuses WM_KEYDOWN, which is 256 characters, so longer names are cut to
       ' 255.
-      sClsName = New String(Chr(0), W_KEYDOWN)
+      sClsName = New String(Chr(0), WM_KEYDOWN)
 
-      lRet = GetClassNameA(lHwnd, sClsName, W_KEYDOWN)
+      lRet = GetClassNameA(lHwnd, sClsName, WM_KEYDOWN)
 
       If lRet > 0 Then
         Return sClsName.Substring(0, lRet)
@@ -294,7 +294,7 @@ Partial Class PrideTor
 
     Friend Shared Sub GetSelectedPosition(ByVal lHwnd As Integer, ByRef lStartPos As Integer, ByRef lEndPos As Integer)
       If IsWindow(lHwnd) Then
-        Dim lSel As Integer = SendMessageByLongA(lHwnd, E_GETSEL, 0, 0)
+        Dim lSel As Integer = SendMessageByLongA(lHwnd, EM_GETSEL, 0, 0)
       End If
     End Sub
 
@@ -311,7 +311,7 @@ Partial Class PrideTor
         If lLen > 0 Then
           lLen = lLen + 1
           sText = New String(Chr(0), lLen)
-          lLen = SendMessageByStringA(hWnd, W_GETTEXT, lLen, sText)
+          lLen = SendMessageByStringA(hWnd, WM_GETTEXT, lLen, sText)
           If lLen > 0 Then
             sText = sText.Substring(0, lLen)
           End If
@@ -321,7 +321,7 @@ Partial Class PrideTor
     End Function
 
     Friend Shared Function GetTextLength(ByVal hWnd As Integer) As Integer
-      Return SendMessageByLongA(hWnd, W_GETTEXTLENGTH, 0, 0)
+      Return SendMessageByLongA(hWnd, WM_GETTEXTLENGTH, 0, 0)
     End Function
 
     ''' <summary>
@@ -342,8 +342,8 @@ Partial Class PrideTor
     Friend Shared Function GetWindowText(ByVal lHwnd As Integer) As String
       Dim lRet As Integer
       Dim sTitle As String
-      sTitle = New String(Chr(0), W_KEYDOWN)
-      lRet = GetWindowTextA(lHwnd, sTitle, W_KEYDOWN)
+      sTitle = New String(Chr(0), WM_KEYDOWN)
+      lRet = GetWindowTextA(lHwnd, sTitle, WM_KEYDOWN)
       If lRet > 0 Then
         Return sTitle.Substring(0, lRet)
       End If
@@ -396,7 +396,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function ReplaceSelection(ByVal hWnd As Integer, ByVal sText As String) As Integer
       If IsWindowA(hWnd) Then
-        Return SendMessageByStringA(hWnd, E_REPLACESEL, 0, sText)
+        Return SendMessageByStringA(hWnd, EM_REPLACESEL, 0, sText)
       End If
       Return 0
     End Function
@@ -431,13 +431,13 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Sub SendKeyDown(ByVal hWnd As Integer, ByVal VirtualKey As Integer)
       If IsWindow(hWnd) Then
-        SendMessageByLongA(hWnd, W_KEYDOWN, VirtualKey, 0)
+        SendMessageByLongA(hWnd, WM_KEYDOWN, VirtualKey, 0)
       End If
     End Sub
 
     Friend Shared Sub SendKeyUp(ByVal hWnd As Integer, ByVal VirtualKey As Integer)
       If IsWindow(hWnd) Then
-        SendMessageByLongA(hWnd, W_KEYUP, VirtualKey, 0)
+        SendMessageByLongA(hWnd, WM_KEYUP, VirtualKey, 0)
       End If
     End Sub
 
@@ -452,7 +452,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function SetSelection(ByVal hWnd As Integer) As Integer
       If IsWindow(hWnd) Then
-        Return SendMessageByLongA(hWnd, E_SETSEL, 0, -1)
+        Return SendMessageByLongA(hWnd, EM_SETSEL, 0, -1)
       End If
       Return 0
     End Function
@@ -470,9 +470,9 @@ Partial Class PrideTor
     Friend Shared Function SetRedraw(ByVal lHwnd As Integer, ByVal bUnlock As Boolean) As Integer
       If IsWindow(lHwnd) Then
         If bUnlock = False Then
-          Return SendMessageByLongA(lHwnd, W_SETREDRAW, 0, 0)
+          Return SendMessageByLongA(lHwnd, WM_SETREDRAW, 0, 0)
         Else
-          Return SendMessageByLongA(lHwnd, W_SETREDRAW, 1, 0)
+          Return SendMessageByLongA(lHwnd, WM_SETREDRAW, 1, 0)
         End If
       End If
       Return 0
@@ -483,7 +483,7 @@ Partial Class PrideTor
     ''' </summary>
     Friend Shared Function SetText(ByVal hWnd As Integer, ByVal sText As String) As Integer
       If IsWindowA(hWnd) Then
-        Return SendMessageByStringA(hWnd, W_SETTEXT, 0, sText)
+        Return SendMessageByStringA(hWnd, WM_SETTEXT, 0, sText)
       End If
       Return 0
     End Function
@@ -553,7 +553,7 @@ Partial Class PrideTor
         hWnd = HWND_BROADCAST
       End If
       sText = "AddSigToReplyNote" & Chr(0)
-      Return SendMessageByStringA(hWnd, W_SETTINGCHANGE, 0, sText)
+      Return SendMessageByStringA(hWnd, WM_SETTINGCHANGE, 0, sText)
     End Function
 
 #End Region
