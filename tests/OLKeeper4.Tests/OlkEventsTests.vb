@@ -26,6 +26,8 @@ Public Class OlkEventsTests
   Private ReadOnly _Keeper As OlkEvents.Application
 
   Public Sub New()
+    ' A new Outlook process: nothing left of an earlier Outlook's end, whatever test ran before.
+    OutlookSession.ResetSharedState(GetType(OlkEvents.Application).Assembly)
     _Outlook.Explorers.Add(_Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox)).Display()
     _Keeper = New OlkEvents.Application(_Outlook, Nothing, 1031)
   End Sub

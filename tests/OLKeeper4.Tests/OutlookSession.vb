@@ -83,7 +83,7 @@ Friend Class OutlookSession
   End Sub
 
   ''' <summary>Sets every shared field to its default, then runs the type initializers again.</summary>
-  Private Shared Sub ResetSharedState(ByVal Asm As Assembly)
+  Friend Shared Sub ResetSharedState(ByVal Asm As Assembly)
     Dim Types As Type() = Asm.GetTypes().Where(Function(t) Not t.IsGenericTypeDefinition).ToArray()
     For Each T As Type In Types
       For Each F As FieldInfo In T.GetFields(BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
