@@ -144,8 +144,7 @@ Partial Class PrideTor
     End Function
 
     Friend Shared Function CreateMapiUtils() As Redemption.MAPIUtils
-      Dim u As Redemption.MAPIUtils = CType(CreateObject(PROG_ID & "sfUtils"), Redemption.MAPIUtils)
-      Return u
+      Return CType(CreateObject(PROG_ID & "sfUtils"), Redemption.MAPIUtils)
     End Function
 
 #End Region
@@ -259,18 +258,14 @@ Partial Class PrideTor
 
       Dim sEntryId As String
       Dim sStoreId As String
-      Dim olFolder0 As Object
 
       sEntryId = ""
       sStoreId = ""
 
       If OLFolder IsNot Nothing Then
 
-        olFolder0 = OLFolder
-        sEntryId = CStr(olFolder0.EntryId)
-        sStoreId = CStr(olFolder0.StoreId)
-
-        olFolder0 = Nothing
+        sEntryId = CStr(OLFolder.EntryId)
+        sStoreId = CStr(OLFolder.StoreId)
 
         Return Session.GetFolderFromID(sEntryId, sStoreId)
 
