@@ -190,9 +190,7 @@ Partial Class PrideTor
     ''' found.
     ''' </summary>
     Friend Shared Function FindWindow(ByVal sClassName As String, ByVal sCaption As String) As Integer
-      'return the handle of window
-      Dim lHwnd As Integer = _FindWindow(sClassName, sCaption)
-      FindWindow = lHwnd
+      Return _FindWindow(sClassName, sCaption)
     End Function
 
     ''' <summary>
@@ -252,28 +250,23 @@ Partial Class PrideTor
     ''' Returns the topmost window on the same Z-order level as lHwnd.
     ''' </summary>
     Friend Shared Function GetFirstSibling(ByVal lHwnd As Integer) As Integer
-      Dim lFirst As Integer = GetWindow(lHwnd, GW_HWNDFIRST)
-      Return lFirst
+      Return GetWindow(lHwnd, GW_HWNDFIRST)
     End Function
 
     Friend Shared Function GetFocus() As Integer
-      Dim lHwnd As Integer = GetFocusA()
-      Return lHwnd
+      Return GetFocusA()
     End Function
 
     Friend Shared Function GetForegroundWindow() As Integer
-      Dim lHwnd As Integer = GetForegroundWindowA()
-      Return lHwnd
+      Return GetForegroundWindowA()
     End Function
 
     Friend Shared Function GetLastSibling(ByVal lHwnd As Integer) As Integer
-      Dim lLast As Integer = GetWindow(lHwnd, GW_HWNDLAST)
-      Return lLast
+      Return GetWindow(lHwnd, GW_HWNDLAST)
     End Function
 
     Friend Shared Function GetNextSibling(ByVal lHwnd As Integer) As Integer
-      Dim lNext As Integer = GetWindow(lHwnd, GW_HWNDNEXT)
-      Return lNext
+      Return GetWindow(lHwnd, GW_HWNDNEXT)
     End Function
 
     ''' <summary>
@@ -288,8 +281,7 @@ Partial Class PrideTor
     End Function
 
     Friend Shared Function GetPreviousSibling(ByVal lHwnd As Integer) As Integer
-      Dim lPrev As Integer = GetWindow(lHwnd, GW_HWNDPREV)
-      Return lPrev
+      Return GetWindow(lHwnd, GW_HWNDPREV)
     End Function
 
     Friend Shared Sub GetSelectedPosition(ByVal lHwnd As Integer, ByRef lStartPos As Integer, ByRef lEndPos As Integer)
