@@ -151,7 +151,7 @@ Partial Class PrideTorOutlook
             End Try
         End Sub
 
-        Protected disposed As [Boolean] = False
+        Protected disposed As Boolean = False
 
     End Class
 
