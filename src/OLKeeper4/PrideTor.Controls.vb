@@ -11,19 +11,19 @@ Partial Class PrideTor
     'Label Control
     Friend Shared Sub LabelControls(ByVal F As IControlResource)
       Dim c As Control
-      Dim f0 As Form
+      Dim oForm As Form
 
       ' The form's Tag and each control's Tag must hold a number or nothing; non-numeric tags
       ' request resource 0. An empty resource text leaves the existing text unchanged.
-      f0 = F.Formular
+      oForm = F.Formular
       Try
 
         Dim ObjTxt As String
-        ObjTxt = F.GetResource(GetTagValue(CStr(f0.Tag)))
-        If ObjTxt.Length > 0 Then f0.Text = ObjTxt
+        ObjTxt = F.GetResource(GetTagValue(CStr(oForm.Tag)))
+        If ObjTxt.Length > 0 Then oForm.Text = ObjTxt
         ' One Try surrounds the whole loop, so the first failing control stops the labelling of
         ' every control after it.
-        For Each c In f0.Controls
+        For Each c In oForm.Controls
           ' Grids are recognised by type name only and handled through late binding.
           If TypeName(c) <> "C1FlexGridClassic" Then
             ObjTxt = F.GetResource(GetTagValue(CStr(c.Tag)))
@@ -167,22 +167,22 @@ Partial Class PrideTor
     'Label Control
     Friend Shared Sub LabelControls(ByVal F As IControlResource, ByVal tp As ToolTip)
       Try
-        Dim f0 As Form = F.Formular()
+        Dim oForm As Form = F.Formular()
         Dim cd As ControlsTT.ControlDescription
         ' Tag must be Nothing or a ControlDescription. Any other object throws here, and the
         ' form stays unlabelled.
-        cd = CType(f0.Tag, ControlsTT.ControlDescription)
+        cd = CType(oForm.Tag, ControlsTT.ControlDescription)
         ' Caption 0 keeps the designer text. CaptionParams fill the {0}, {1} placeholders of the
         ' resource text.
         If cd IsNot Nothing AndAlso cd.Caption Then
           Dim s As String = F.GetResource(cd.Caption)
           If cd.CaptionParams Is Nothing Then
-            f0.Text = s
+            oForm.Text = s
           Else
-            f0.Text = String.Format(s, cd.CaptionParams)
+            oForm.Text = String.Format(s, cd.CaptionParams)
           End If
         End If
-        LabelControl(F, f0.Controls, tp)
+        LabelControl(F, oForm.Controls, tp)
       Catch ex As Exception
       End Try
     End Sub

@@ -159,17 +159,17 @@ Partial Class PrideTor
     Friend Shared Function FolderIsReadOnly(ByVal Folder As Object) As Boolean
       Dim iAccess As Integer
       Dim iPropTag As Integer
-      Dim fo1 As Redemption.RDOFolder = Nothing
+      Dim oRdoFolder As Redemption.RDOFolder = Nothing
       Try
         iPropTag = &HFF40003 ' PR_ACCESS
         If Folder IsNot Nothing Then
           If TypeOf Folder Is Redemption.RDOFolder Then
-            fo1 = CType(Folder, Redemption.RDOFolder)
+            oRdoFolder = CType(Folder, Redemption.RDOFolder)
           Else
-            fo1 = Dimdo.GetRdoFolder(Folder)
+            oRdoFolder = Dimdo.GetRdoFolder(Folder)
           End If
-          If fo1(iPropTag) IsNot Nothing Then
-            iAccess = CInt(fo1(iPropTag))
+          If oRdoFolder(iPropTag) IsNot Nothing Then
+            iAccess = CInt(oRdoFolder(iPropTag))
             If (iAccess Or 1) <> iAccess Then
               Return True
             End If

@@ -83,10 +83,10 @@ Partial Class PrideTor
     Friend Shared Function GetCurrentItem() As Object
       Dim olWnd As Object
       Dim olSel As OlInterop.Selection = Nothing
-      Dim oItem0 As Object
+      Dim oItem As Object
 
       olWnd = Nothing
-      oItem0 = Nothing
+      oItem = Nothing
 
       Try
         If MsOutlook IsNot Nothing Then
@@ -97,20 +97,20 @@ Partial Class PrideTor
               olSel = GetExplorerSelection(CType(olWnd, OlInterop.Explorer))
               If olSel IsNot Nothing AndAlso olSel.Count Then
                 ' Selection indexes start at 1.
-                oItem0 = olSel.Item(1)
+                oItem = olSel.Item(1)
               End If
             Else
               ' Inspector
               olWnd = MsOutlook.ActiveInspector()
               If olWnd IsNot Nothing Then
-                oItem0 = olWnd.CurrentItem
+                oItem = olWnd.CurrentItem
               End If
             End If
           End If
         End If
       Catch ex As Exception
       End Try
-      Return oItem0
+      Return oItem
     End Function
 
     ''' <summary>
