@@ -174,7 +174,6 @@ Partial Class PrideTor
       Dim oItem As Object = Nothing
       Dim oRecips As Object = Nothing
       Dim oRecip As Object = Nothing
-      Dim sEmail As String = ""
 
       olMailItem = CType(_MsOutlookApp.CreateItem(OlInterop.OlItemType.olMailItem), OlInterop.MailItem)
 
